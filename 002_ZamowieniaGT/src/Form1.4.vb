@@ -11,7 +11,7 @@ Partial Public Class Form1
 #Region "Globalne dane"
     ''' <summary>
     ''' Builds the setup for one document kind. With Zrodlowy = False, RodzajDokumentu is already a
-    ''' kind 0-18 as numbered in the second Select. With Zrodlowy = True it is a source code 0-14
+    ''' kind 0-18 as numbered in the second Select. With Zrodlowy = True it is a source code 0-15
     ''' that is first translated to such a kind. Any number that ends up outside 0-18 (other than
     ''' 99) returns an object with only DokRodzajZamGT set, and the rest keeps the
     ''' ParametryDokumentu defaults. Example: (3, True) gives kind 1, so DokTyp 4, Mnemonik "RS" and
@@ -50,8 +50,9 @@ Partial Public Class Form1
                 Case 9 : RodzajDokumentu = 7 'MM
                 Case 10 : RodzajDokumentu = 8
                 Case 11, 12 : RodzajDokumentu = 9
-                Case 13 : RodzajDokumentu = 15
-                Case 14 : RodzajDokumentu = 18
+                Case 13 : RodzajDokumentu = 11 'PW
+                Case 14 : RodzajDokumentu = 15 'FM
+                Case 15 : RodzajDokumentu = 18 'RZ
             End Select
         End If
 

@@ -304,7 +304,7 @@ Partial Public Class Form1
             ' Selects which position column ties positions to a source: trade-document id or
             ' warehouse-document id.
             Select Case cmbM_rodzaj_src.WybraneId
-                Case 1, 2, 3, 4, 5, 6, 11, 15
+                Case 1, 2, 3, 4, 5, 6, 11, 15, 16
                     GetZamSql1 = "ob_DokHanId"
                 Case 7, 8, 9, 10, 12, 13, 14
                     GetZamSql1 = "ob_DokMagId"
@@ -643,13 +643,13 @@ Partial Public Class Form1
                             sNumer = oDokZam.NumerPelny
                             iTyp = oDokZam.Typ
                             oDokZam.Zamknij()
-                            Marshal.ReleaseComObject(oDokZam)
+                            If Marshal.IsComObject(oDokZam) Then Marshal.ReleaseComObject(oDokZam)
                             oDokZam = OSF.DokManager().WczytajDokument(NumerID)
                             DataPowRel = oDokZam.DataWystawienia
                             NrPelnyTmp = oDokZam.NumerPelny
                             srctyp = oDokZam.Typ
                             oDokZam.Zamknij()
-                            Marshal.ReleaseComObject(oDokZam)
+                            If Marshal.IsComObject(oDokZam) Then Marshal.ReleaseComObject(oDokZam)
                             ' With one source, the documents are linked by id, number and date.
                             ' For target types 2, 21 and 1 the target points to the order; for any
                             ' other type the order points to the target. Neither UPDATE overwrites
@@ -669,7 +669,7 @@ Partial Public Class Form1
                                 oDokZam.StatusDokumentu = InsERT.SubiektDokumentStatusEnum.gtaSubiektDokumentStatusZrealizowany
                                 oDokZam.Zapisz()
                                 oDokZam.Zamknij()
-                                Marshal.ReleaseComObject(oDokZam)
+                                If Marshal.IsComObject(oDokZam) Then Marshal.ReleaseComObject(oDokZam)
                             Next
                         End If
 
@@ -738,6 +738,8 @@ Partial Public Class Form1
                             If konf.VBool8 AndAlso sql_Select(Myconn.SqlConn, True, bZamNowy, "SELECT * from dbo.dok__dokument WHERE dok_id IN (" & sDok2Zam & ") ORDER BY dok_DataWyst DESC, dok_Nr DESC, dok_Id DESC", "Błąd odczytu zamówień do różnicowych", Nothing, 1500, Nothing) Then
 
                                 For i = 0 To bZamNowy.Rows.Count - 1
+                                    ' The difference order takes the number and date of the current row's order.
+                                    iOldGenRoz = bZamNowy.Rows(i)("dok_Id") : iOldGenRozMm = bZamNowy.Rows(i)("dok_Nr") : dOldGenRozMm = bZamNowy.Rows(i)("dok_DataWyst")
                                     If cmbM_rodzaj_src.WybraneId = 1 Then
                                         ' ZKzal is used only when every ticked order had PodTyp 1.
                                         If Not bZaliczki And oTypPod = 1 Then

@@ -8,7 +8,6 @@ Imports Wspolne_RALSAZA.SferaGT
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Public Const NIPLPC As String = "1234567890"
 
 
     Private Sub lnk_odswiez_LinkClicked(sender As Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnk_odswiez.LinkClicked
@@ -365,9 +364,9 @@ Partial Public Class Form1
         If Wspolne_RALSAZA.SprawdzNip(Myconn.SqlConn, Form1.NIPLPC, False, Nothing) Then
             ' These three buttons are shown only when SprawdzNip confirms NIPLPC against the
             ' connected database.
-            bt_TORNENIAPa.Visible = True
-            bt_TORNENIAFs.Visible = True
-            bt_TORNENIAWz.Visible = True
+            bt_LPCPa.Visible = True
+            bt_LPCFs.Visible = True
+            bt_LPCWz.Visible = True
         End If
 
         ' A negative VInt4 marks a configuration not yet updated for version 2.2. It is derived

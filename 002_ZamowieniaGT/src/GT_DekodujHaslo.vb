@@ -21,7 +21,7 @@ Public Class GT_DekodujHaslo
                 tReturn = True
             End If
         Catch ex As Exception
-            Wspolne_GETIT.blad("Błąd Czy jest", ex, Nothing, Nothing)
+            Wspolne_RALSAZA.blad("Błąd Czy jest", ex, Nothing, Nothing)
             tReturn = False
         End Try
 
@@ -56,7 +56,7 @@ Public Class GT_DekodujHaslo
             ' A Nothing PassCoded or any COM error lands in the catch and returns False without
             ' logging.
             PassDeCoded = CType(objInterop, DbManLib.IScrambler).Decode(PassCoded.ToString, 16)
-            Runtime.InteropServices.Marshal.ReleaseComObject(objInterop)
+            If Runtime.InteropServices.Marshal.IsComObject(objInterop) Then Runtime.InteropServices.Marshal.ReleaseComObject(objInterop)
             tReturn = True
         Catch ex As Exception
             tReturn = False

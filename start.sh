@@ -1,0 +1,14 @@
+#!/usr/bin/env bash
+# Start programu z zastępnikami: buduje, uruchamia zastępnik SQL Servera (stubs/SqlServer/start.sh:
+# przy pierwszym starcie tworzy bazę demo i wykonuje 002_ZamowieniaGT/sql/*.sql), rejestruje ProgId
+# DbMan.CoScrambler w rejestrze Mono (HKCR\DbMan.CoScrambler\CLSID) i uruchamia ZamowieniaGT.exe.
+set -euo pipefail
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+dotnet build ZamowieniaGT.slnx -nologo -v q >/dev/null
+stubs/SqlServer/start.sh
+klucz="${MONO_REGISTRY_PATH:-/etc/mono/registry}/ClassesRoot/dbman.coscrambler/clsid"
+mkdir -p "$klucz"
+printf '<values>\n<value name=""\ntype="string">{358DFEB7-A577-46CC-B684-58B8920F35FF}</value>\n</values>\n' > "$klucz/values.xml"
+cd 002_ZamowieniaGT/src/bin/Debug/net48
+exec mono ZamowieniaGT.exe "$@"
