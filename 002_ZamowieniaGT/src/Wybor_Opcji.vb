@@ -13,7 +13,7 @@ Public Class Wybor_Opcji
     Private ReadOnly Nazwy As New List(Of String)
     Private ReadOnly Zaznaczone As New List(Of Integer)
     Private ReadOnly Procedury As New List(Of Action)
-    Private fm As Form
+    Private dd As ToolStripDropDown
     Private lista As CheckedListBox
     Private bUstawiam As Boolean
 
@@ -75,7 +75,7 @@ Public Class Wybor_Opcji
     End Function
 
     Public Sub Zakoncz()
-        If fm IsNot Nothing Then fm.Close()
+        If dd IsNot Nothing Then dd.Close() : dd.Dispose() : dd = Nothing
         If lk IsNot Nothing Then
             RemoveHandler lk.LinkClicked, AddressOf lk_LinkClicked
             lk.Text = lkTekst
@@ -101,26 +101,25 @@ Public Class Wybor_Opcji
         If tt IsNot Nothing Then tt.SetToolTip(lk, s)
     End Sub
 
-    ' Lista z pozycją "dowolny" na początku (gdy pokazywana).
+    ' Lista z pozycją "dowolny" na początku (gdy pokazywana), zamykana kliknięciem poza nią.
     Private Sub lk_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs)
-        If fm IsNot Nothing Then fm.Close()
-        fm = New Form With {.Text = sTytul, .FormBorderStyle = FormBorderStyle.FixedToolWindow, .ShowInTaskbar = False,
-            .StartPosition = FormStartPosition.Manual, .KeyPreview = True}
-        lista = New CheckedListBox With {.Dock = DockStyle.Fill, .CheckOnClick = True, .IntegralHeight = False}
+        If dd IsNot Nothing Then dd.Close() : dd.Dispose()
+        lista = New CheckedListBox With {.CheckOnClick = True, .IntegralHeight = False, .BorderStyle = BorderStyle.None}
         bUstawiam = True
         If bDowolne Then lista.Items.Add(sDowolne, IsDowolneChecked)
         For i As Integer = 0 To Ids.Count - 1
             lista.Items.Add(Nazwy(i), Zaznaczone.Contains(Ids(i)))
         Next
         bUstawiam = False
-        fm.Controls.Add(lista)
-        fm.ClientSize = New Size(Math.Max(lk.Width, 220), Math.Min(lista.Items.Count, 15) * lista.ItemHeight + 8)
-        fm.Location = lk.PointToScreen(New Point(0, lk.Height))
         AddHandler lista.ItemCheck, AddressOf lista_ItemCheck
-        AddHandler fm.Deactivate, Sub(s, a) CType(s, Form).Close()
-        AddHandler fm.KeyDown, Sub(s, a) If a.KeyCode = Keys.Escape OrElse a.KeyCode = Keys.Enter Then CType(s, Form).Close()
-        AddHandler fm.FormClosed, Sub(s, a) If fm Is s Then fm = Nothing
-        fm.Show(lk.FindForm)
+        Dim host As New ToolStripControlHost(lista) With {.AutoSize = False, .Font = lk.Font}
+        lista.Size = New Size(Math.Max(lk.Width, 220), Math.Min(lista.Items.Count, 15) * lista.ItemHeight + 6)
+        host.Size = lista.Size
+        dd = New ToolStripDropDown
+        dd.Items.Add(New ToolStripLabel(sTytul) With {.Font = New Font(lk.Font, FontStyle.Bold)})
+        dd.Items.Add(host)
+        dd.Show(lk, New Point(0, lk.Height))
+        lista.Focus()
     End Sub
 
     Private Sub lista_ItemCheck(sender As Object, e As ItemCheckEventArgs)

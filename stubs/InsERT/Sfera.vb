@@ -150,14 +150,14 @@ Friend Class Sesja
         If Not windows Then b.UserID = login : b.Password = haslo
         Polaczenie = New SqlConnection(b.ConnectionString)
         Polaczenie.Open()
-        Dim t = Tabela("SELECT uz_Id, uz_Haslo FROM pd_Uzytkownik WHERE uz_Id=@p0 OR uz_Nazwisko+' '+uz_Imie=@p1", If(TypeOf oper Is Integer, oper, -1), oper.ToString)
+        Dim t = Tabela("SELECT uz_Id, uz_Haslo FROM pd_Uzytkownik WHERE uz_Aktywny=1 AND (uz_Id=@p0 OR RTRIM(uz_Nazwisko+' '+uz_Imie)=@p1)", If(TypeOf oper Is Integer, oper, -1), oper.ToString)
         If t.Rows.Count = 0 OrElse New DbManLib.CoScrambler().Decode(If(t.Rows(0)(1).ToString, ""), 16) <> If(operHaslo, "") Then
             Polaczenie.Close()
             Throw New COMException("Nieprawidłowa nazwa lub hasło operatora.")
         End If
         OperatorId = t.Rows(0)(0)
         MagazynId = Wartosc("SELECT MIN(mag_Id) FROM sl_Magazyn")
-        Podmiot = Wartosc("SELECT TOP 1 pd_Nazwa FROM pd_Podmiot").ToString
+        Podmiot = Wartosc("SELECT TOP 1 pd_Nazwa FROM pd__Podmiot").ToString
     End Sub
 
     Private Function Polecenie(sql As String, p() As Object) As SqlCommand

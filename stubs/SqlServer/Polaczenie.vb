@@ -252,6 +252,7 @@ Friend Class Polaczenie
     ''' <summary>Wykonuje polecenia partii i zapisuje ich wyniki; False – błąd (token ERROR już zapisany).</summary>
     Private Function Wykonaj(sql As String, parametry As Dictionary(Of String, Object), wRpc As Boolean) As Boolean
         Try
+            tl.Parametry = parametry
             Dim polecenia = tl.Przetlumacz(sql)
             Dim typDone As Byte = If(wRpc, &HFF, &HFD)
             For i = 0 To polecenia.Count - 1
@@ -286,7 +287,7 @@ Friend Class Polaczenie
             Return True
         Catch ex As Exception
             Blad(50000, 16, ex.Message)
-            If Program.Gadatliwy Then Console.Error.WriteLine("Błąd: " & ex.Message & vbLf & "  SQL: " & sql)
+            Console.Error.WriteLine("Błąd: " & ex.Message & vbLf & "  SQL: " & sql)
             Return False
         End Try
     End Function
@@ -299,8 +300,8 @@ Friend Class Polaczenie
         For i = 0 To w.Nazwy.Count - 1
             Dim nazwa = w.Nazwy(i), typ = w.Deklarowane(i)
             If String.IsNullOrEmpty(typ) Then
-                Dim e As List(Of Tok) = Nothing
-                If p.Wyrazenia.TryGetValue(nazwa, e) Then typ = tl.TypWyrazenia(e)
+                tl.Aliasy = p.Wyrazenia
+                typ = tl.TypAliasu(nazwa)
                 If typ Is Nothing Then tl.Kolumny.TryGetValue(nazwa, typ)
                 If Not Tlumacz.Tokenizuj(nazwa).All(Function(t) t.R = RodzajTok.Slowo) Then nazwa = "" ' wyrażenie bez aliasu
             End If
@@ -432,16 +433,11 @@ Friend Class Polaczenie
         Dim typ = d(p) : p += 1
         Dim ic = CultureInfo.InvariantCulture
         Select Case typ
-            Case &H30, &H32, &H34, &H38, &H7F, &H3B, &H3C, &H3D, &H3E, &H7A, &H3A ' stałej długości
-                Dim n = If(typ = &H30 OrElse typ = &H32, 1, If(typ = &H34, 2, If(typ = &H38 OrElse typ = &H3B OrElse typ = &H7A OrElse typ = &H3A, 4, 8)))
-                Dim v = Liczbowa(typ, d, p, n)
-                p += n
-                Return v
-            Case &H26, &H68, &H6D, &H6E, &H6F, &H24, &H6A, &H6C, &H28, &H2A, &H29
+            Case &H26, &H68, &H6D, &H6E, &H6F, &H6A, &H6C, &H28, &H2A
                 Dim skala = 0
                 If typ = &H6A OrElse typ = &H6C Then
                     skala = d(p + 2) : p += 3
-                ElseIf typ = &H2A OrElse typ = &H29 Then
+                ElseIf typ = &H2A Then
                     skala = d(p) : p += 1
                 ElseIf typ <> &H28 Then
                     p += 1
@@ -449,22 +445,23 @@ Friend Class Polaczenie
                 Dim n = d(p) : p += 1
                 If n = 0 Then Return Nothing
                 Dim v As Object
+                Dim dzien = Function(k As Integer) New DateTime(1, 1, 1).AddDays(d(k) + d(k + 1) * 256 + d(k + 2) * 65536)
                 Select Case typ
-                    Case &H6A, &H6C
+                    Case &H26 : v = If(n = 1, CLng(d(p)), If(n = 2, CLng(BitConverter.ToInt16(d, p)), If(n = 4, CLng(BitConverter.ToInt32(d, p)), BitConverter.ToInt64(d, p))))
+                    Case &H68 : v = d(p) <> 0
+                    Case &H6D : v = If(n = 4, CDbl(BitConverter.ToSingle(d, p)), BitConverter.ToDouble(d, p))
+                    Case &H6E : v = If(n = 4, BitConverter.ToInt32(d, p), (CLng(BitConverter.ToInt32(d, p)) << 32) Or BitConverter.ToUInt32(d, p + 4)) / 10000D
+                    Case &H6F : v = If(n = 4, Dzien0.AddDays(BitConverter.ToUInt16(d, p)).AddMinutes(BitConverter.ToUInt16(d, p + 2)),
+                                       Dzien0.AddDays(BitConverter.ToInt32(d, p)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(d, p + 4) / 0.3)))
+                    Case &H28 : v = dzien(p)
+                    Case &H2A
+                        Dim czas = 0L
+                        For i = n - 4 To 0 Step -1 : czas = czas * 256 + d(p + i) : Next
+                        v = dzien(p + n - 3).AddTicks(czas * CLng(Math.Pow(10, 7 - skala)))
+                    Case Else
                         Dim b(15) As Byte
                         Array.Copy(d, p + 1, b, 0, n - 1)
                         v = New Decimal(BitConverter.ToInt32(b, 0), BitConverter.ToInt32(b, 4), BitConverter.ToInt32(b, 8), d(p) = 0, CByte(skala))
-                    Case &H24 : v = New Guid(d.Skip(p).Take(16).ToArray).ToString
-                    Case &H28 : v = New DateTime(1, 1, 1).AddDays(d(p) + d(p + 1) * 256 + d(p + 2) * 65536)
-                    Case &H2A, &H29
-                        Dim dt = n - If(typ = &H2A, 3, 0)
-                        Dim czas = 0L
-                        For i = dt - 1 To 0 Step -1 : czas = czas * 256 + d(p + i) : Next
-                        Dim t = TimeSpan.FromTicks(czas * CLng(Math.Pow(10, 7 - skala)))
-                        v = If(typ = &H29, CObj(t.ToString), New DateTime(1, 1, 1).AddDays(d(p + dt) + d(p + dt + 1) * 256 + d(p + dt + 2) * 65536).Add(t))
-                    Case Else
-                        Dim t As Byte = If(typ = &H26, If(n = 1, &H30, If(n = 2, &H34, If(n = 4, &H38, &H7F))), If(typ = &H68, &H32, If(typ = &H6D, If(n = 4, &H3B, &H3E), If(typ = &H6E, If(n = 4, &H7A, &H3C), If(n = 4, &H3A, &H3D)))))
-                        v = Liczbowa(t, d, p, n)
                 End Select
                 p += n
                 Return v
@@ -489,7 +486,7 @@ Friend Class Polaczenie
                     b = d.Skip(p).Take(n).ToArray : p += n
                 End If
                 Return If(typ = &HA5 OrElse typ = &HAD, CObj(b), If(tekst, Encoding.Unicode.GetString(b), Encoding.GetEncoding(28591).GetString(b)))
-            Case &H22, &H23, &H63
+            Case &H22, &H23, &H63 ' IMAGE, TEXT, NTEXT (np. @stmt dłuższe niż 4000 znaków)
                 p += 4
                 If typ <> &H22 Then p += 5
                 Dim n = BitConverter.ToInt32(d, p) : p += 4
@@ -501,20 +498,5 @@ Friend Class Polaczenie
         End Select
     End Function
 
-    Private Shared Function Liczbowa(typ As Byte, d As Byte(), p As Integer, n As Integer) As Object
-        Select Case typ
-            Case &H30 : Return CLng(d(p))
-            Case &H32 : Return d(p) <> 0
-            Case &H34 : Return CLng(BitConverter.ToInt16(d, p))
-            Case &H38 : Return CLng(BitConverter.ToInt32(d, p))
-            Case &H7F : Return BitConverter.ToInt64(d, p)
-            Case &H3B : Return CDbl(BitConverter.ToSingle(d, p))
-            Case &H3E : Return BitConverter.ToDouble(d, p)
-            Case &H7A : Return BitConverter.ToInt32(d, p) / 10000D
-            Case &H3C : Return ((CLng(BitConverter.ToInt32(d, p)) << 32) Or BitConverter.ToUInt32(d, p + 4)) / 10000D
-            Case &H3A : Return Dzien0.AddDays(BitConverter.ToUInt16(d, p)).AddMinutes(BitConverter.ToUInt16(d, p + 2))
-            Case Else : Return Dzien0.AddDays(BitConverter.ToInt32(d, p)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(d, p + 4) / 0.3))
-        End Select
-    End Function
 #End Region
 End Class

@@ -4,7 +4,6 @@ Module Program
     Public Port As Integer = 1433
     Public Dane As String = "dane"
     Public DomyslnaBaza As String = "master"
-    Public Gadatliwy As Boolean = True
     Public Loginy As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     Private licznik As Integer = 50
 

@@ -39,19 +39,32 @@ Friend Class Polecenie
     Public Sql As String
     Public Rodzaj As String ' SELECT, INSERT, UPDATE, DELETE, USE, INNE
     Public Baza As String
-    Public Wyrazenia As New Dictionary(Of String, List(Of Tok))(StringComparer.OrdinalIgnoreCase)
+    Public Wyrazenia As New MapaAliasow
+End Class
+
+''' <summary>Wyrażenia list SELECT według aliasu, wszystkie wystąpienia od najbardziej zewnętrznego.</summary>
+Friend Class MapaAliasow
+    Inherits Dictionary(Of String, List(Of List(Of Tok)))
+    Sub New()
+        MyBase.New(StringComparer.OrdinalIgnoreCase)
+    End Sub
 End Class
 
 Friend Class Tlumacz
     ''' <summary>Typy deklarowane kolumn tabel i widoków bazy (nazwa kolumny → typ).</summary>
     Public Kolumny As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     Public Spid As Integer
+    ''' <summary>Parametry bieżącego wywołania RPC (typ wyniku "SELECT @p").</summary>
+    Public Parametry As Dictionary(Of String, Object)
+    ''' <summary>Wyrażenia list SELECT bieżącego polecenia według aliasu.</summary>
+    Public Aliasy As MapaAliasow
+    Private ReadOnly wToku As New HashSet(Of List(Of Tok))
     Public Bazy As Func(Of IEnumerable(Of String))
 
     Private Shared ReadOnly SlowaKoncaListy As String() = {"FROM", "INTO", "WHERE", "GROUP", "ORDER", "HAVING", "UNION", "EXCEPT", "INTERSECT"}
     Private Shared ReadOnly Kluczowe As String() = {"END", "NULL", "AND", "OR", "NOT", "ELSE", "THEN", "FROM", "WHERE", "AS", "ON", "IS", "IN", "CASE", "WHEN", "DISTINCT", "SELECT", "BETWEEN", "LIKE", "EXISTS"}
-    Private Shared ReadOnly Znane As String() = {"ISNULL", "LEN", "SUBSTRING", "LEFT", "RIGHT", "CHARINDEX", "GETDATE", "SCOPE_IDENTITY", "YEAR", "MONTH", "DAY", "DATEDIFF", "DATEADD", "CAST", "CONVERT"}
-    Private Shared ReadOnly FunkcjeTekstu As String() = {"UPPER", "LOWER", "RTRIM", "LTRIM", "TRIM", "SUBSTRING", "SUBSTR", "REPLACE", "LEFT", "RIGHT"}
+    Private Shared ReadOnly Znane As String() = {"ISNULL", "LEN", "GETDATE", "SCOPE_IDENTITY", "YEAR", "DATEDIFF", "CAST"}
+    Private Shared ReadOnly FunkcjeTekstu As String() = {"UPPER", "LOWER", "RTRIM", "LTRIM", "SUBSTR", "REPLACE"}
 
     ''' <summary>Czyta typy kolumn tabel i widoków bazy; kolumnom widoków bez typu daje typ ich wyrażenia.</summary>
     Sub Wczytaj(b As Baza)
@@ -60,8 +73,8 @@ Friend Class Tlumacz
             Dim wyr = If(o(1) = "view", Wyrazenia(Tokenizuj(o(2))), Nothing)
             For Each k In b.Wykonaj("PRAGMA table_info(""" & o(0) & """)").Wiersze
                 Dim typ As String = k(2)
-                Dim e As List(Of Tok) = Nothing
-                If typ = "" AndAlso wyr IsNot Nothing AndAlso wyr.TryGetValue(k(1), e) Then typ = TypWyrazenia(e)
+                Aliasy = wyr
+                If typ = "" Then typ = TypAliasu(k(1))
                 If typ <> "" AndAlso Not Kolumny.ContainsKey(k(1)) Then Kolumny(k(1)) = typ
             Next
         Next
@@ -212,6 +225,7 @@ Friend Class Tlumacz
         If pierwszy.Jest("SELECT", "INSERT", "UPDATE", "DELETE") Then p.Rodzaj = pierwszy.T.ToUpper
         If pierwszy.Jest("WITH") Then p.Rodzaj = "SELECT"
         p.Wyrazenia = Wyrazenia(s)
+        Aliasy = p.Wyrazenia
         Top(s)
         p.Sql = Tekst(Przeksztalc(s))
         w.Add(p)
@@ -242,9 +256,9 @@ Friend Class Tlumacz
         Next
     End Sub
 
-    ''' <summary>Wyrażenia list SELECT według aliasu (pierwsze wystąpienie, czyli najbardziej zewnętrzne).</summary>
-    Shared Function Wyrazenia(s As List(Of Tok)) As Dictionary(Of String, List(Of Tok))
-        Dim w As New Dictionary(Of String, List(Of Tok))(StringComparer.OrdinalIgnoreCase)
+    ''' <summary>Wyrażenia list SELECT (wszystkich, także podzapytań) według aliasu.</summary>
+    Shared Function Wyrazenia(s As List(Of Tok)) As MapaAliasow
+        Dim w As New MapaAliasow
         For i = 0 To s.Count - 1
             If Not s(i).Jest("SELECT") Then Continue For
             Dim k = i + 1
@@ -271,7 +285,7 @@ Friend Class Tlumacz
         Return w
     End Function
 
-    Private Shared Sub DodajPozycje(w As Dictionary(Of String, List(Of Tok)), p As List(Of Tok))
+    Private Shared Sub DodajPozycje(w As MapaAliasow, p As List(Of Tok))
         If p.Count = 0 Then Return
         Dim nazwa As String = Nothing, wyr = p
         Dim ost = p.Last
@@ -288,7 +302,9 @@ Friend Class Tlumacz
         ElseIf ost.R = RodzajTok.Tekst AndAlso p.Count >= 2 AndAlso p(p.Count - 2).Jest("AS") Then
             nazwa = ost.T : wyr = p.Take(p.Count - 2).ToList
         End If
-        If nazwa IsNot Nothing AndAlso Not w.ContainsKey(nazwa) Then w(nazwa) = wyr
+        If nazwa Is Nothing Then Return
+        If Not w.ContainsKey(nazwa) Then w(nazwa) = New List(Of List(Of Tok))
+        w(nazwa).Add(wyr)
     End Sub
 
 #Region "Przekształcenia"
@@ -312,8 +328,6 @@ Friend Class Tlumacz
                         Case "@@SPID" : k = New Tok(RodzajTok.Liczba, Spid.ToString)
                         Case "@@VERSION" : k = New Tok(RodzajTok.Tekst, Program.Wersja)
                         Case "@@IDENTITY" : k = New Tok(RodzajTok.Surowy, "last_insert_rowid()")
-                        Case "@@ROWCOUNT" : k = New Tok(RodzajTok.Surowy, "changes()")
-                        Case "@@TRANCOUNT" : k = New Tok(RodzajTok.Liczba, "0")
                     End Select
                 Case RodzajTok.Tekst
                     k = New Tok(RodzajTok.Tekst, DataLiteral(k.T, False))
@@ -345,41 +359,20 @@ Friend Class Tlumacz
         Select Case nazwa
             Case "ISNULL" : sql = "IFNULL(" & String.Join(", ", a) & ")"
             Case "LEN" : sql = "length(rtrim(" & a(0) & "))"
-            Case "SUBSTRING" : sql = "substr(" & String.Join(", ", a) & ")"
-            Case "LEFT" : sql = "substr(" & a(0) & ", 1, " & a(1) & ")"
-            Case "RIGHT" : sql = "substr(" & a(0) & ", -(" & a(1) & "))"
-            Case "CHARINDEX" : sql = "instr(" & a(1) & ", " & a(0) & ")"
             Case "GETDATE" : sql = "datetime('now', 'localtime')"
             Case "SCOPE_IDENTITY" : sql = "last_insert_rowid()"
             Case "YEAR" : sql = "CAST(strftime('%Y', " & a(0) & ") AS INTEGER)"
-            Case "MONTH" : sql = "CAST(strftime('%m', " & a(0) & ") AS INTEGER)"
-            Case "DAY" : sql = "CAST(strftime('%d', " & a(0) & ") AS INTEGER)"
             Case "DATEDIFF"
-                Select Case a(0).ToLower
-                    Case "dd", "d", "day" : sql = "CAST(julianday(date(" & a(2) & ")) - julianday(date(" & a(1) & ")) AS INTEGER)"
-                    Case "mm", "m", "month" : sql = "((CAST(strftime('%Y', {1}) AS INTEGER) * 12 + CAST(strftime('%m', {1}) AS INTEGER)) - (CAST(strftime('%Y', {0}) AS INTEGER) * 12 + CAST(strftime('%m', {0}) AS INTEGER)))"
-                    Case "yy", "yyyy", "year" : sql = "(CAST(strftime('%Y', {1}) AS INTEGER) - CAST(strftime('%Y', {0}) AS INTEGER))"
-                    Case Else : Throw New Exception("DATEDIFF: nieobsługiwana część daty " & a(0))
-                End Select
-                sql = String.Format(sql, a(1), a(2))
-            Case "DATEADD"
-                Dim jedn = New Dictionary(Of String, String) From {{"dd", "days"}, {"d", "days"}, {"day", "days"}, {"mm", "months"}, {"m", "months"}, {"month", "months"},
-                    {"yy", "years"}, {"yyyy", "years"}, {"year", "years"}, {"hh", "hours"}, {"hour", "hours"}, {"mi", "minutes"}, {"n", "minutes"}, {"minute", "minutes"}, {"ss", "seconds"}, {"s", "seconds"}, {"second", "seconds"}}
-                sql = "datetime(" & a(2) & ", (" & a(1) & ") || ' " & jedn(a(0).ToLower) & "')"
-            Case "CAST", "CONVERT"
-                Dim x As List(Of Tok), typ As List(Of Tok)
-                If nazwa = "CAST" Then
-                    Dim g = 0, k = od
-                    While k <= doI AndAlso Not (g = 0 AndAlso t(k).Jest("AS"))
-                        If t(k).Z("(") Then g += 1
-                        If t(k).Z(")") Then g -= 1
-                        k += 1
-                    End While
-                    x = t.GetRange(od, k - od) : typ = t.GetRange(k + 1, doI - k)
-                Else
-                    Dim arg = Argumenty(t, od, doI)
-                    typ = arg(0) : x = arg(1)
-                End If
+                If Not {"dd", "day"}.Contains(a(0).ToLower) Then Throw New Exception("DATEDIFF: nieobsługiwana część daty " & a(0))
+                sql = "CAST(julianday(date(" & a(2) & ")) - julianday(date(" & a(1) & ")) AS INTEGER)"
+            Case "CAST"
+                Dim g = 0, k = od
+                While k <= doI AndAlso Not (g = 0 AndAlso t(k).Jest("AS"))
+                    If t(k).Z("(") Then g += 1
+                    If t(k).Z(")") Then g -= 1
+                    k += 1
+                End While
+                Dim x = t.GetRange(od, k - od), typ = t.GetRange(k + 1, doI - k)
                 Dim wx = Tekst(Przeksztalc(x))
                 Select Case RodzajTypu(typ(0).T)
                     Case "D"
@@ -484,6 +477,10 @@ Friend Class Tlumacz
                 Case RodzajTok.Liczba : Return If(p.T.Contains("."), Nothing, "int")
                 Case RodzajTok.Slowo : Return Kolumna(p.T)
                 Case RodzajTok.Surowy : Return TypWyrazenia(Tokenizuj(p.T))
+                Case RodzajTok.Zmienna
+                    Dim v As Object = Nothing
+                    If Parametry Is Nothing OrElse Not Parametry.TryGetValue(p.T, v) OrElse v Is Nothing Then Return Nothing
+                    Return If(TypeOf v Is Decimal, "decimal(38,4)", If(TypeOf v Is DateTime, "datetime", If(TypeOf v Is Boolean, "bit", If(TypeOf v Is Long, "int", If(TypeOf v Is Double, "float", If(TypeOf v Is Byte(), "image", "nvarchar"))))))
                 Case Else : Return Nothing
             End Select
         End If
@@ -494,11 +491,10 @@ Friend Class Tlumacz
                 Case "CAST"
                     Dim k = a(0).FindLastIndex(Function(x) x.Jest("AS"))
                     Return If(k < 0, Nothing, Tekst(a(0).Skip(k + 1)))
-                Case "CONVERT" : Return Tekst(a(0))
                 Case "ISNULL", "IFNULL", "COALESCE" : Return If(TypWyrazenia(a(0)), TypWyrazenia(a.Last))
                 Case "SUM", "MAX", "MIN", "ROUND", "ABS", "AVG" : Return TypWyrazenia(a(0))
-                Case "GETDATE", "DATEADD", "DATETIME", "DATE" : Return "datetime"
-                Case "DATEDIFF", "YEAR", "MONTH", "DAY", "LEN", "LENGTH", "COUNT", "CHARINDEX", "INSTR", "LAST_INSERT_ROWID", "SCOPE_IDENTITY" : Return "int"
+                Case "GETDATE", "DATETIME", "DATE" : Return "datetime"
+                Case "DATEDIFF", "YEAR", "LEN", "LENGTH", "COUNT", "LAST_INSERT_ROWID", "SCOPE_IDENTITY" : Return "int"
             End Select
             If p.Jest(FunkcjeTekstu) Then Return "nvarchar"
             Return Nothing
@@ -545,10 +541,27 @@ Friend Class Tlumacz
         Return Polacz(typy)
     End Function
 
+    ''' <summary>Typ kolumny tabeli/widoku, a gdy takiej nie ma – typ wyrażenia o tym aliasie w bieżącym poleceniu.</summary>
     Private Function Kolumna(nazwa As String) As String
         Dim t As String = Nothing
-        Kolumny.TryGetValue(nazwa, t)
-        Return If(t = "", Nothing, t)
+        If Kolumny.TryGetValue(nazwa, t) AndAlso t <> "" Then Return t
+        Return TypAliasu(nazwa)
+    End Function
+
+    ''' <summary>Typ pierwszego wyrażenia o tym aliasie, którego typ da się ustalić (bez zapętlenia).</summary>
+    Function TypAliasu(nazwa As String) As String
+        Dim lista As List(Of List(Of Tok)) = Nothing
+        If Aliasy Is Nothing OrElse Not Aliasy.TryGetValue(nazwa, lista) Then Return Nothing
+        For Each e In lista
+            If Not wToku.Add(e) Then Continue For
+            Try
+                Dim t = TypWyrazenia(e)
+                If t IsNot Nothing Then Return t
+            Finally
+                wToku.Remove(e)
+            End Try
+        Next
+        Return Nothing
     End Function
 
     ''' <summary>Typ wspólny: decimal przed money przed float przed int; daty, bity i teksty gdy tylko one.</summary>

@@ -1,7 +1,7 @@
 ' Stand-in for WMI's "SELECT * FROM Win32_Printer" (System.Management): the printers Mono knows through CUPS.
 
 Public Class WqlObjectQuery
-    Public Sub New(queryOrClassName As String)
+    Public Sub New(query As String)
     End Sub
 End Class
 

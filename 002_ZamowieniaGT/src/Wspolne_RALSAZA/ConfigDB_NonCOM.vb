@@ -4,11 +4,11 @@ Namespace Global.Wspolne_RALSAZA
 
     Public Module ConfigDB_NonCOM
 
-        ' Tabele bazy podmiotu: /work/notes/schema-contract.md
-        Private Const ZapytanieWersja As String = "SELECT TOP 1 <WERSJA> AS wersja FROM <TABELA_WERSJI>"
-        Private Const ZapytaniePodmiot As String = "SELECT TOP 1 <NAZWA> AS nazwa FROM <TABELA_PODMIOTU>"
-        Private Const ZapytanieNip As String = "SELECT TOP 1 <NIP> AS nip FROM <TABELA_PODMIOTU>"
-        Private Const ZapytanieSesja As String = "DELETE FROM pd_Sesja WHERE <SPID>=@@SPID; INSERT INTO pd_Sesja (<SPID>, <OPERATOR>, <APLIKACJA>, <START>) VALUES (@@SPID, @op, @app, GETDATE())"
+        Private Const ZapytanieWersja As String = "SELECT TOP 1 sw_Numer FROM dbo.sys_Wersja"
+        Private Const ZapytaniePodmiot As String = "SELECT TOP 1 pd_Nazwa FROM dbo.pd__Podmiot"
+        Private Const ZapytanieNip As String = "SELECT TOP 1 pd_NIP AS nip FROM dbo.pd__Podmiot"
+        Private Const ZapytanieSesja As String = "DELETE FROM dbo.pd_Sesja WHERE ses_Spid=@@SPID; " &
+            "INSERT INTO dbo.pd_Sesja (ses_UzytkId, ses_Aplikacja, ses_Stanowisko, ses_Spid, ses_Start) VALUES (@op, @app, @stan, @@SPID, GETDATE())"
 
         ''' <summary>
         ''' Tworzy i otwiera Myconn.SqlConn z danych serwera, bazy i loginu SQL, odczytuje wersję bazy
@@ -21,11 +21,8 @@ Namespace Global.Wspolne_RALSAZA
                 ZamknijSQL(Myconn.SqlConn)
                 Myconn.SqlConn = New SqlConnection(b.ConnectionString)
                 Myconn.SqlConn.Open()
-                Dim w As Object = Nothing
-                If Not sql_Select_Value(Myconn.SqlConn, False, w, ZapytanieWersja, "wersja", "Błąd odczytu wersji bazy danych") Then Return False
-                Myconn.GTWersja = CInt(w)
-                If Not sql_Select_Value(Myconn.SqlConn, False, w, ZapytaniePodmiot, "nazwa", "Błąd odczytu nazwy podmiotu") Then Return False
-                Myconn.GTNazwaPodmiotu = CStr(w)
+                Myconn.GTWersja = CInt(Wartosc(Myconn.SqlConn, ZapytanieWersja, "Brak wersji bazy danych - to nie jest baza podmiotu Subiekta GT"))
+                Myconn.GTNazwaPodmiotu = CStr(Wartosc(Myconn.SqlConn, ZapytaniePodmiot, "Brak danych podmiotu w bazie"))
                 Return True
             Catch ex As Exception
                 MeTopMost(Okno)
@@ -98,7 +95,7 @@ Namespace Global.Wspolne_RALSAZA
         ''' <summary>Wiersz sesji w pd_Sesja dla SPID tego połączenia, operatora i aplikacji.</summary>
         Public Function SetInsertGT_pd_Sesja(ByVal OperatorId As Integer, ByVal Aplikacja As pdSesjaApplicationId, ByVal Conn As SqlConnection) As Boolean
             Return sql_Exec(Conn, True, ZapytanieSesja, "Błąd zapisu sesji pd_Sesja",
-                            {New SqlParameter("@op", OperatorId), New SqlParameter("@app", CInt(Aplikacja))})
+                            {New SqlParameter("@op", OperatorId), New SqlParameter("@app", CInt(Aplikacja)), New SqlParameter("@stan", Environment.MachineName)})
         End Function
 
         Private Function Polecenie(ByVal Conn As SqlConnection, ByVal Otworz As Boolean, ByVal Zapytanie As String, ByVal Parametry As SqlParameter(), ByVal Timeout As Integer, ByVal Transakcja As SqlTransaction) As SqlCommand
@@ -106,6 +103,14 @@ Namespace Global.Wspolne_RALSAZA
             Dim cmd As New SqlCommand(Zapytanie, Conn, Transakcja) With {.CommandTimeout = Timeout}
             If Parametry IsNot Nothing Then cmd.Parameters.AddRange(Parametry.Select(Function(x) CType(CType(x, ICloneable).Clone(), SqlParameter)).ToArray())
             Return cmd
+        End Function
+
+        Private Function Wartosc(ByVal Conn As SqlConnection, ByVal Zapytanie As String, ByVal BrakOpis As String) As Object
+            Using cmd As New SqlCommand(Zapytanie, Conn)
+                Dim w = cmd.ExecuteScalar()
+                If w Is Nothing OrElse IsDBNull(w) Then Throw New Exception(BrakOpis)
+                Return w
+            End Using
         End Function
 
         Private Function Cyfry(ByVal Tekst As String) As String

@@ -50,7 +50,7 @@ Namespace Global.Wspolne_RALSAZA
     End Class
 
     ''' <summary>
-    ''' Konfiguracja programu w bazie podmiotu (tabela rs_Konfiguracja), wiersz na numer programu i zestaw.
+    ''' Konfiguracja programu w bazie podmiotu (tabela zgt_Konfiguracja), wiersz na numer programu i zestaw.
     ''' Gdy wiersza brak: DefaultData=True, liczby -1, teksty puste, logiczne False.
     ''' </summary>
     Public Class Konfiguracja_RALSAZA
@@ -70,7 +70,7 @@ Namespace Global.Wspolne_RALSAZA
             KConn = Conn : KZestaw = Zestaw : KProgram = ProgramNumer : KTransakcja = Transakcja
             VInt1 = -1 : VInt2 = -1 : VInt3 = -1 : VInt4 = -1 : VInt5 = -1 : VInt6 = -1 : VMoney4 = -1 : VStr1 = "" : VStr5 = ""
             Dim dt As DataTable = Nothing
-            If sql_Select(Conn, True, dt, "SELECT * FROM rs_Konfiguracja WHERE kfg_Program=@prg AND kfg_Zestaw=@zest", "Błąd odczytu konfiguracji programu", Klucz(), 30, Transakcja) _
+            If sql_Select(Conn, True, dt, "SELECT * FROM dbo.zgt_Konfiguracja WHERE kfg_Program=@prg AND kfg_Zestaw=@zest", "Błąd odczytu konfiguracji programu", Klucz(), 30, Transakcja) _
                     AndAlso dt.Rows.Count > 0 Then
                 For Each n In Pola
                     Dim w = dt.Rows(0)("kfg_" & n)
@@ -87,8 +87,8 @@ Namespace Global.Wspolne_RALSAZA
             For Each n In Pola
                 par.Add(New SqlParameter("@" & n, If(Me.GetType().GetField(n).GetValue(Me), DBNull.Value)))
             Next
-            Return sql_Exec(If(Conn, KConn), True, "DELETE FROM rs_Konfiguracja WHERE kfg_Program=@prg AND kfg_Zestaw=@zest; " &
-                            "INSERT INTO rs_Konfiguracja (kfg_Program, kfg_Zestaw, kfg_" & String.Join(", kfg_", Pola) & ") VALUES (@prg, @zest, @" & String.Join(", @", Pola) & ")",
+            Return sql_Exec(If(Conn, KConn), True, "DELETE FROM dbo.zgt_Konfiguracja WHERE kfg_Program=@prg AND kfg_Zestaw=@zest; " &
+                            "INSERT INTO dbo.zgt_Konfiguracja (kfg_Program, kfg_Zestaw, kfg_" & String.Join(", kfg_", Pola) & ") VALUES (@prg, @zest, @" & String.Join(", @", Pola) & ")",
                             "Błąd zapisu konfiguracji programu", par.ToArray(), If(Transakcja, KTransakcja), 30)
         End Function
 
@@ -100,7 +100,7 @@ Namespace Global.Wspolne_RALSAZA
         Public Const DniWersjiProbnej As Integer = 30
 
         ''' <summary>
-        ''' Czasowa wersja próbna dla Demo (NIP podmiotu bez licencji). Start zapisany w rs_WersjaProbna przy
+        ''' Czasowa wersja próbna dla Demo (NIP podmiotu bez licencji). Start zapisany w zgt_Proba przy
         ''' pierwszym uruchomieniu; DemoData = ostatni dzień okresu. W okresie: komunikat (pierwszy raz
         ''' KomunikatAktywacja, potem KomunikatOkresProbny) i Demo=False. Po okresie: KomunikatPoOkresie,
         ''' Demo zostaje True, widoczne WerDem. False gdy nie udało się odczytać/zapisać startu (koniec programu).
@@ -112,13 +112,13 @@ Namespace Global.Wspolne_RALSAZA
             If Not Demo Then Return True
             Dim dt As DataTable = Nothing
             Dim prg = {New SqlParameter("@prg", ProgramNumer)}
-            If Not sql_Select(Conn, True, dt, "SELECT wp_DataStartu FROM rs_WersjaProbna WHERE wp_Program=@prg", "Błąd odczytu wersji próbnej programu", prg) Then Return False
+            If Not sql_Select(Conn, True, dt, "SELECT prb_DataStartu FROM dbo.zgt_Proba WHERE prb_Program=@prg", "Błąd odczytu wersji próbnej programu", prg) Then Return False
             Dim Start As Date = Date.Today
             Dim Komunikat As String = KomunikatAktywacja
             If dt.Rows.Count > 0 AndAlso Not IsDBNull(dt.Rows(0)(0)) Then
                 Start = CDate(dt.Rows(0)(0)).Date
                 Komunikat = KomunikatOkresProbny
-            ElseIf Not sql_Exec(Conn, True, "INSERT INTO rs_WersjaProbna (wp_Program, wp_DataStartu) VALUES (@prg, @start)", "Błąd zapisu wersji próbnej programu",
+            ElseIf Not sql_Exec(Conn, True, "INSERT INTO dbo.zgt_Proba (prb_Program, prb_DataStartu) VALUES (@prg, @start)", "Błąd zapisu wersji próbnej programu",
                                 {New SqlParameter("@prg", ProgramNumer), New SqlParameter("@start", SqlDbType.DateTime) With {.Value = Start}}) Then
                 Return False
             End If

@@ -15,7 +15,7 @@ Namespace Global.Wspolne_RALSAZA
         Public Sub New()
             Text = "Wynik operacji"
             Size = New Size(700, 450)
-            StartPosition = FormStartPosition.CenterParent
+            StartPosition = FormStartPosition.CenterScreen
             Controls.Add(tx_Log)
             Controls.Add(bt_Przerwij)
         End Sub

@@ -11,17 +11,20 @@ Namespace Global.Wspolne_RALSAZA
         End Sub
 
         ''' <summary>
-        ''' Tekst błędu: opis, komunikat wyjątku, z WyjatkiWewnetrzne komunikaty wyjątków wewnętrznych,
+        ''' Tekst błędu: opis (z ": " gdy nie kończy się spacją ani dwukropkiem), komunikat wyjątku, z WyjatkiWewnetrzne komunikaty wyjątków wewnętrznych,
         ''' bez BezStosu stos wywołań; z Conn/Baza serwer i baza.
         ''' </summary>
         Public Function blad_opis(ByVal Opis As String, ByVal ex As Exception, Optional ByVal Conn As SqlConnection = Nothing, Optional ByVal Baza As String = Nothing,
                                   Optional ByVal WyjatkiWewnetrzne As Boolean = True, Optional ByVal BezStosu As Boolean = True) As String
             Dim s As String = If(Opis, "")
             If ex IsNot Nothing Then
+                If s <> "" AndAlso Not Char.IsWhiteSpace(s.Last()) AndAlso s.Last() <> ":"c Then s &= ": "
                 s &= ex.Message
                 Dim w As Exception = ex.InnerException
+                Dim ost As String = ex.Message
                 While WyjatkiWewnetrzne AndAlso w IsNot Nothing
-                    s &= NewLine(1) & w.Message
+                    If w.Message <> ost Then s &= NewLine(1) & w.Message
+                    ost = w.Message
                     w = w.InnerException
                 End While
                 If Not BezStosu AndAlso ex.StackTrace IsNot Nothing Then s &= NewLine(1) & ex.StackTrace

@@ -80,6 +80,7 @@ CREATE TABLE dok__Dokument (dok_Id INTEGER PRIMARY KEY, dok_Typ int NOT NULL, do
   dok_KwKredyt money NOT NULL DEFAULT 0, dok_KredytId int, dok_KwPrzelew money NOT NULL DEFAULT 0,
   dok_Waluta varchar(3) NOT NULL DEFAULT 'PLN', dok_WalutaKurs decimal(10,4) NOT NULL DEFAULT 1, dok_WalutaLiczbaJednostek int NOT NULL DEFAULT 1,
   dok_WalutaDataKursu datetime, dok_CenyTyp int NOT NULL DEFAULT 1, dok_RodzajOperacjiVat int NOT NULL DEFAULT 0, dok_TransakcjaKod int,
+  dok_WSTOPanstwoKonsumentaId int, dok_WSTOPanstwoRozpoczeciaWysylkiId int, dok_WSTOInformacjeDodatkowe nvarchar(255),
   dok_CesjaPlatnosci bit NOT NULL DEFAULT 0, dok_Status int NOT NULL DEFAULT 1, dok_StatusEx int NOT NULL DEFAULT 0,
   dok_DoDokId int, dok_DoDokNrPelny varchar(30), dok_DoDokDataWyst datetime,
   dok_KatId int, dok_Uwagi nvarchar(500), dok_KwZrealizowano money NOT NULL DEFAULT 0);
