@@ -28,6 +28,7 @@ Public Class GT_KhInstynkt
     Private WithEvents lista As ListBox
     Private bUstawiam As Boolean
 
+    ''' <summary>Lista pod polem Tekst: najwyżej LiczbaWierszy kontrahentów; TypDok nie zmienia wyszukiwania.</summary>
     Public Sub Init(Tekst As TextBox, EtykietaSymbol As Label, Conn As SqlConnection, TypDok As GTTypDok, Szerokosc As Integer, LiczbaWierszy As Integer)
         tx = Tekst
         lb = EtykietaSymbol
@@ -65,7 +66,7 @@ Public Class GT_KhInstynkt
         Dim fm As Form = tx.FindForm
         If fm Is Nothing Then Exit Sub
         If lista.Parent IsNot fm Then fm.Controls.Add(lista)
-        lista.Height = iWierszy * lista.ItemHeight + 4
+        lista.Height = Math.Min(lista.Items.Count, iWierszy) * lista.ItemHeight + 4
         Dim p As Point = fm.PointToClient(tx.Parent.PointToScreen(tx.Location))
         If p.Y + tx.Height + lista.Height > fm.ClientSize.Height AndAlso p.Y - lista.Height >= 0 Then
             lista.Location = New Point(p.X, p.Y - lista.Height)

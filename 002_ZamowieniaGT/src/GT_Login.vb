@@ -96,12 +96,12 @@ Public Class GT_Login
         tx_Haslo.Focus()
     End Sub
 
-    ''' <summary>Przepisuje zalogowanego operatora do Myconn (hasło zapisane i odkodowane).</summary>
+    ''' <summary>Przepisuje zalogowanego operatora do Myconn (hasło operatora dla Sfery, odkodowane).</summary>
     Public Sub UstawUzytkownikGT(Myconn As StructBazaSQL_NonCOM)
         If Uzytkownik Is Nothing Then Exit Sub
         Myconn.GTUserId = CInt(Uzytkownik("uz_Id"))
         Myconn.GTUserNazwiskoImie = Uzytkownik("uz_NazwiskoImie").ToString
-        Myconn.GTUserHaslo = If(IsDBNull(Uzytkownik("uz_Haslo")), "", Uzytkownik("uz_Haslo").ToString)
+        Myconn.GTUserHaslo = HasloOdkodowane
         Myconn.GTUserHasloOdkodowane = HasloOdkodowane
         Myconn.GTUserHasloOdkodowaneOK = True
     End Sub

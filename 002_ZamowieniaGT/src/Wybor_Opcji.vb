@@ -133,7 +133,7 @@ Public Class Wybor_Opcji
         Else
             ZaznaczID(Ids(e.Index - p), zaznacz)
             ' bez "dowolny" ostatnia opcja zostaje zaznaczona
-            If Not bDowolne AndAlso Zaznaczone.Count = 0 Then Zaznaczone.Add(Ids(e.Index)) : e.NewValue = CheckState.Checked : Exit Sub
+            If Not bDowolne AndAlso Zaznaczone.Count = 0 Then Zaznaczone.Add(Ids(e.Index - p)) : e.NewValue = CheckState.Checked : Exit Sub
         End If
         bUstawiam = True
         For i As Integer = 0 To lista.Items.Count - 1

@@ -15,7 +15,7 @@ Public Class fm_about
         MaximizeBox = False
         MinimizeBox = False
         ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
+        StartPosition = FormStartPosition.CenterScreen
         Controls.AddRange({lb_Program, lb_Wersja, lb_Licencja, bt_OK})
         AcceptButton = bt_OK
         CancelButton = bt_OK

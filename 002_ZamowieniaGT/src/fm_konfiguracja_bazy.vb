@@ -72,12 +72,38 @@ Public Class fm_konfiguracja_bazy
             If Not String.IsNullOrEmpty(Baza) Then cb_Baza.Items.Add(Baza) : cb_Baza.SelectedIndex = 0
             SQLWybranaBaza = ""
             fmResult = False
+            If Not String.IsNullOrEmpty(Environment.GetEnvironmentVariable(ZestManLib.ZestawienieZamowieniaGT.ZmiennaSerwer)) Then InitZSubiekta()
             Return True
         Catch ex As Exception
             blad("Błąd odczytu danych logowania do bazy", ex)
             Return False
         End Try
     End Function
+
+    ''' <summary>
+    ''' Start z Subiekta GT (zestawienie własne ZestManLib): baza, login SQL, operator i magazyn hosta;
+    ''' nazwa operatora i jego hasło (odkodowane GT_DekodujHaslo) z bazy Subiekta.
+    ''' </summary>
+    Private Sub InitZSubiekta()
+        Dim Zmienna = Function(n As String) Environment.GetEnvironmentVariable(n)
+        Dim dt As New DataTable
+        com_dll = True
+        tx_Serwer.Text = Zmienna(ZestManLib.ZestawienieZamowieniaGT.ZmiennaSerwer)
+        cb_Autentykacja.SelectedIndex = If(Zmienna(ZestManLib.ZestawienieZamowieniaGT.ZmiennaWinAuth) = "1", 1, 0)
+        tx_Login.Text = Zmienna(ZestManLib.ZestawienieZamowieniaGT.ZmiennaLogin)
+        tx_Haslo.Text = Zmienna(ZestManLib.ZestawienieZamowieniaGT.ZmiennaHaslo)
+        com_GTUserID = CInt(Zmienna(ZestManLib.ZestawienieZamowieniaGT.ZmiennaOperator))
+        com_GTMagId = CInt(Zmienna(ZestManLib.ZestawienieZamowieniaGT.ZmiennaMagazyn))
+        Using c As SqlConnection = Polaczenie(Zmienna(ZestManLib.ZestawienieZamowieniaGT.ZmiennaBaza))
+            If sql_Select(c, True, dt, "SELECT RTRIM(uz_Nazwisko + ' ' + uz_Imie) AS uz_NazwiskoImie, uz_Haslo FROM pd_Uzytkownik WHERE uz_Id = @id",
+                          "Błąd odczytu operatora Subiekta GT", {New SqlParameter("@id", com_GTUserID)}, 30, Nothing) AndAlso dt.Rows.Count = 1 _
+               AndAlso GT_DekodujHaslo.InsertGT_DecodePassword(dt.Rows(0)("uz_Haslo").ToString, com_GTUserPasswd) Then
+                com_GTUserNazwiskoImie = dt.Rows(0)("uz_NazwiskoImie").ToString
+                SQLWybranaBaza = c.Database
+                fmResult = True
+            End If
+        End Using
+    End Sub
 
     Private Function Polaczenie(Baza As String) As SqlConnection
         Dim b As New SqlConnectionStringBuilder With {.DataSource = tx_Serwer.Text.Trim, .InitialCatalog = Baza, .IntegratedSecurity = (cb_Autentykacja.SelectedIndex = 1)}

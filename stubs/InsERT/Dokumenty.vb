@@ -325,7 +325,7 @@ Public Class SuDokument
         Me.S = s
         H("dok_Typ") = typ : H("dok_PodTyp") = podtyp : H("dok_MagId") = s.MagazynId : H("dok_DataWyst") = Today : H("dok_PlatTermin") = Today
         H("dok_NrPelnyOryg") = "" : H("dok_CenyTyp") = If(typ = 21, 0, 1) : H("dok_Waluta") = "PLN" : H("dok_WalutaKurs") = 1D : H("dok_WalutaLiczbaJednostek") = 1
-        H("dok_Status") = If(typ = 15 OrElse typ = 16, SubiektDokumentStatusEnum.gtaSubiektDokumentStatusBezRezerwacji, SubiektDokumentStatusEnum.gtaSubiektDokumentStatusWywolany)
+        H("dok_Status") = CInt(If(typ = 15 OrElse typ = 16, SubiektDokumentStatusEnum.gtaSubiektDokumentStatusBezRezerwacji, SubiektDokumentStatusEnum.gtaSubiektDokumentStatusWywolany))
     End Sub
     Friend Sub New(s As Sesja, id As Integer)
         Me.S = s

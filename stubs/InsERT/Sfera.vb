@@ -49,7 +49,7 @@ Public Class GT
     Public Property [Operator] As String
     Public Property OperatorHaslo As String
 
-    ''' <summary>Loguje operatora (po pełnej nazwie) i zwraca moduł wg Produkt; błędne dane = wyjątek.</summary>
+    ''' <summary>Loguje operatora (pełna nazwa, hasło operatora jawne) i zwraca moduł wg Produkt; błędne dane = wyjątek.</summary>
     Public Function Uruchom(tryb As Integer, flagi As Integer) As Object
         Dim m As Modul
         Select Case Produkt
@@ -60,7 +60,7 @@ Public Class GT
         End Select
         Dim win As Boolean = Autentykacja = AutentykacjaEnum.gtaAutentykacjaWindows
         Dim haslo As String = If(win, "", Text.Encoding.UTF8.GetString(Convert.FromBase64String(If(UzytkownikHaslo, ""))))
-        m.S = New Sesja(Serwer, Baza, Uzytkownik, haslo, win, [Operator], OperatorHaslo)
+        m.S = New Sesja(Serwer, Baza, Uzytkownik, haslo, win, [Operator], OperatorHaslo, False)
         Return m
     End Function
 End Class
@@ -112,10 +112,10 @@ End Class
 Public Class Navireo
     Inherits Subiekt
     Public ReadOnly Property DkrManager As New DkrManager
-    ''' <summary>Loguje operatora po Id; błędne dane = wyjątek.</summary>
+    ''' <summary>Loguje operatora po Id z odkodowanym hasłem; błędne dane = wyjątek.</summary>
     Public Sub Zaloguj(serwer As String, autentykacjaWindows As Integer, uzytkownik As String, uzytkownikHaslo As String, baza As String,
                        a As String, b As String, autentykacja As AutentykacjaEnum, operatorId As Integer, operatorHaslo As String)
-        S = New Sesja(serwer, baza, uzytkownik, uzytkownikHaslo, autentykacjaWindows <> 0, operatorId, operatorHaslo)
+        S = New Sesja(serwer, baza, uzytkownik, uzytkownikHaslo, autentykacjaWindows <> 0, operatorId, operatorHaslo, False)
     End Sub
 End Class
 
@@ -145,13 +145,14 @@ Friend Class Sesja
     Friend Podmiot As String
     Friend Ui As SynchronizationContext = SynchronizationContext.Current
 
-    Sub New(serwer As String, baza As String, login As String, haslo As String, windows As Boolean, oper As Object, operHaslo As String)
+    ''' <summary>Łączy z bazą; operator aktywny, po Id albo "Nazwisko Imię"; hasło jak w uz_Haslo (zakodowane) albo odkodowane przez DbMan.</summary>
+    Sub New(serwer As String, baza As String, login As String, haslo As String, windows As Boolean, oper As Object, operHaslo As String, zakodowane As Boolean)
         Dim b As New SqlConnectionStringBuilder With {.DataSource = serwer, .InitialCatalog = baza, .IntegratedSecurity = windows}
         If Not windows Then b.UserID = login : b.Password = haslo
         Polaczenie = New SqlConnection(b.ConnectionString)
         Polaczenie.Open()
         Dim t = Tabela("SELECT uz_Id, uz_Haslo FROM pd_Uzytkownik WHERE uz_Aktywny=1 AND (uz_Id=@p0 OR RTRIM(uz_Nazwisko+' '+uz_Imie)=@p1)", If(TypeOf oper Is Integer, oper, -1), oper.ToString)
-        If t.Rows.Count = 0 OrElse New DbManLib.CoScrambler().Decode(If(t.Rows(0)(1).ToString, ""), 16) <> If(operHaslo, "") Then
+        If t.Rows.Count = 0 OrElse If(zakodowane, t.Rows(0)(1).ToString, New DbManLib.CoScrambler().Decode(t.Rows(0)(1).ToString, 16)) <> If(operHaslo, "") Then
             Polaczenie.Close()
             Throw New COMException("Nieprawidłowa nazwa lub hasło operatora.")
         End If

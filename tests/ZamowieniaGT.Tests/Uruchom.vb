@@ -1,5 +1,6 @@
 Imports System.Reflection
 
+
 ''' <summary>
 ''' Uruchamia testy oznaczone &lt;Fact&gt; po kolei w wątku STA (WinForms pod Mono ma jeden wątek UI)
 ''' i kończy linią "N passed, N failed".
@@ -22,6 +23,7 @@ Public Module Uruchom
                 End Try
             Next
         Next
+        Srodowisko.Zatrzymaj()
         Console.WriteLine(ok & " passed, " & zle & " failed")
         Return If(zle = 0 AndAlso ok > 0, 0, 1)
     End Function

@@ -21,8 +21,8 @@ Namespace Global.Wspolne_RALSAZA
                 ZamknijSQL(Myconn.SqlConn)
                 Myconn.SqlConn = New SqlConnection(b.ConnectionString)
                 Myconn.SqlConn.Open()
-                Myconn.GTWersja = CInt(Wartosc(Myconn.SqlConn, ZapytanieWersja, "Brak wersji bazy danych - to nie jest baza podmiotu Subiekta GT"))
-                Myconn.GTNazwaPodmiotu = CStr(Wartosc(Myconn.SqlConn, ZapytaniePodmiot, "Brak danych podmiotu w bazie"))
+                Myconn.GTWersja = CInt(Skalar(Myconn.SqlConn, ZapytanieWersja, "Brak wersji bazy danych - to nie jest baza podmiotu Subiekta GT"))
+                Myconn.GTNazwaPodmiotu = CStr(Skalar(Myconn.SqlConn, ZapytaniePodmiot, "Brak danych podmiotu w bazie"))
                 Return True
             Catch ex As Exception
                 MeTopMost(Okno)
@@ -105,7 +105,7 @@ Namespace Global.Wspolne_RALSAZA
             Return cmd
         End Function
 
-        Private Function Wartosc(ByVal Conn As SqlConnection, ByVal Zapytanie As String, ByVal BrakOpis As String) As Object
+        Private Function Skalar(ByVal Conn As SqlConnection, ByVal Zapytanie As String, ByVal BrakOpis As String) As Object
             Using cmd As New SqlCommand(Zapytanie, Conn)
                 Dim w = cmd.ExecuteScalar()
                 If w Is Nothing OrElse IsDBNull(w) Then Throw New Exception(BrakOpis)

@@ -97,7 +97,7 @@ Namespace Global.Wspolne_RALSAZA
         End Function
 
         ''' <summary>Długość czasowej wersji próbnej w dniach (dzień startu i 29 kolejnych).</summary>
-        Public Const DniWersjiProbnej As Integer = 30
+        Private Const DniWersjiProbnej As Integer = 30
 
         ''' <summary>
         ''' Czasowa wersja próbna dla Demo (NIP podmiotu bez licencji). Start zapisany w zgt_Proba przy

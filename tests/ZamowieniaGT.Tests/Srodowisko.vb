@@ -1,0 +1,70 @@
+Imports System.Data.SqlClient
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+
+''' <summary>
+''' Prywatna instancja zastępnika SQL Servera (stubs/SqlServer/start.sh) ze świeżą bazą demo na wolnym
+''' porcie oraz ProgId DbMan.CoScrambler w rejestrze Mono – tak jak robi to start.sh programu.
+''' </summary>
+Public Module Srodowisko
+
+    Public ReadOnly Repo As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", ".."))
+    Public Const Baza As String = "SubiektDemo"
+    Public Const Login As String = "sa"
+    Public Const Haslo As String = "Demo1234"
+    Private _port As Integer = 0
+    Private _dane As String
+
+    Public ReadOnly Property Serwer As String
+        Get
+            Uruchom()
+            Return "127.0.0.1," & _port
+        End Get
+    End Property
+
+    Public Function Polaczenie() As SqlConnection
+        Dim c As New SqlConnection("Server=" & Serwer & ";Database=" & Baza & ";User ID=" & Login & ";Password=" & Haslo & ";")
+        c.Open()
+        Return c
+    End Function
+
+    Public Function Wartosc(sql As String) As Object
+        Using c = Polaczenie(), k As New SqlCommand(sql, c)
+            Return k.ExecuteScalar()
+        End Using
+    End Function
+
+    Public Sub Wykonaj(sql As String)
+        Using c = Polaczenie(), k As New SqlCommand(sql, c)
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Sub Uruchom()
+        If _port > 0 Then Return
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start() : _port = CType(l.LocalEndpoint, IPEndPoint).Port : l.Stop()
+        _dane = Path.Combine(Path.GetTempPath(), "zgt-testy-" & _port)
+        If Directory.Exists(_dane) Then Directory.Delete(_dane, True)
+        Skrypt("")
+        Using k = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("DbMan.CoScrambler\CLSID")
+            k.SetValue("", "{358DFEB7-A577-46CC-B684-58B8920F35FF}")
+        End Using
+    End Sub
+
+    Public Sub Zatrzymaj()
+        If _port > 0 Then Skrypt("stop") : _port = 0
+    End Sub
+
+    Private Sub Skrypt(arg As String)
+        Dim p As New ProcessStartInfo("bash", """" & Path.Combine(Repo, "stubs", "SqlServer", "start.sh") & """ " & arg) With {.UseShellExecute = False}
+        p.EnvironmentVariables("SQLSERVER_PORT") = _port.ToString
+        p.EnvironmentVariables("SQLSERVER_DANE") = _dane
+        Using pr = Process.Start(p)
+            pr.WaitForExit()
+            If pr.ExitCode <> 0 Then Throw New Exception("start.sh " & arg & " zakończony kodem " & pr.ExitCode)
+        End Using
+    End Sub
+
+End Module
