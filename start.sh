@@ -1,7 +1,8 @@
 #!/usr/bin/env bash
 # Start programu z zastępnikami: buduje, uruchamia zastępnik SQL Servera (stubs/SqlServer/start.sh:
 # przy pierwszym starcie tworzy bazę demo i wykonuje 002_ZamowieniaGT/sql/*.sql), rejestruje ProgId
-# DbMan.CoScrambler w rejestrze Mono (HKCR\DbMan.CoScrambler\CLSID) i uruchamia ZamowieniaGT.exe.
+# DbMan.CoScrambler w rejestrze Mono (HKCR\DbMan.CoScrambler\CLSID) i uruchamia ZamowieniaGT.exe
+# (albo, z argumentem "zestawienie", przykład hosta Subiekta GT startujący program przez wtyczkę).
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
@@ -10,5 +11,11 @@ stubs/SqlServer/start.sh
 klucz="${MONO_REGISTRY_PATH:-/etc/mono/registry}/ClassesRoot/dbman.coscrambler/clsid"
 mkdir -p "$klucz"
 printf '<values>\n<value name=""\ntype="string">{358DFEB7-A577-46CC-B684-58B8920F35FF}</value>\n</values>\n' > "$klucz/values.xml"
-cd 002_ZamowieniaGT/src/bin/Debug/net48
+PROGRAM=002_ZamowieniaGT/src/bin/Debug/net48
+if [ "${1:-}" = "zestawienie" ]; then
+  # Przykład hosta: Subiekt GT uruchamia program jako zestawienie własne (ZestManLib) z operatorem i magazynem.
+  shift
+  exec mono przyklad/HostZestawienia/bin/Debug/net48/HostZestawienia.exe "$@"
+fi
+cd "$PROGRAM"
 exec mono ZamowieniaGT.exe "$@"

@@ -1,10 +1,8 @@
-Imports System.IO
-Imports System.Reflection
 Imports ZestManLib
 
-' Przykład części Subiekta GT przy zestawieniu własnym: ładuje wtyczkę z folderu programu, tworzy ją
+' Przykład części Subiekta GT przy zestawieniu własnym: tworzy wtyczkę (ZestManLib.dll obok, z programem)
 ' po ProgId i woła Wykonaj z połączeniem bazy demo, operatorem i magazynem.
-' Argumenty: folder programu, serwer, baza, login, hasło, id operatora, id magazynu.
+' Argumenty: serwer, baza, login, hasło, id operatora, id magazynu.
 Module HostZestawienia
 
     ''' <summary>Połączenie ADO hosta – wtyczka czyta z niego tylko ConnectionString.</summary>
@@ -47,11 +45,10 @@ Module HostZestawienia
 
     Function Main(args As String()) As Integer
         Dim a = Function(i As Integer, d As String) If(args.Length > i, args(i), d)
-        Assembly.LoadFrom(Path.Combine(Path.GetFullPath(a(0, ".")), "ZestManLib.dll"))
         Dim wtyczka As IZestawienieWlasne = CType(CreateObject("ZestManLib.ZamowieniaGT"), IZestawienieWlasne)
         Console.WriteLine(wtyczka.Nazwa & " – " & wtyczka.Opis)
-        Dim dane As New DaneZestawienia With {.OperatorId = a(5, "2"), .Magazyn = CInt(a(6, "3"))}
-        dane.Polaczenie.ConnectionString = "Provider=SQLOLEDB.1;Persist Security Info=True;Data Source=" & a(1, "127.0.0.1,1433") & ";Initial Catalog=" & a(2, "SubiektDemo") & ";User ID=" & a(3, "sa") & ";Password=" & a(4, "Demo1234")
+        Dim dane As New DaneZestawienia With {.OperatorId = a(4, "2"), .Magazyn = CInt(a(5, "3"))}
+        dane.Polaczenie.ConnectionString = "Provider=SQLOLEDB.1;Persist Security Info=True;Data Source=" & a(0, "127.0.0.1,1433") & ";Initial Catalog=" & a(1, "SubiektDemo") & ";User ID=" & a(2, "sa") & ";Password=" & a(3, "Demo1234")
         wtyczka.Wykonaj(dane)
         CType(wtyczka, ZestawienieZamowieniaGT).Proces.WaitForExit()
         Return CType(wtyczka, ZestawienieZamowieniaGT).Proces.ExitCode

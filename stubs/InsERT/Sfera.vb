@@ -60,7 +60,7 @@ Public Class GT
         End Select
         Dim win As Boolean = Autentykacja = AutentykacjaEnum.gtaAutentykacjaWindows
         Dim haslo As String = If(win, "", Text.Encoding.UTF8.GetString(Convert.FromBase64String(If(UzytkownikHaslo, ""))))
-        m.S = New Sesja(Serwer, Baza, Uzytkownik, haslo, win, [Operator], OperatorHaslo, False)
+        m.S = New Sesja(Serwer, Baza, Uzytkownik, haslo, win, [Operator], OperatorHaslo)
         Return m
     End Function
 End Class
@@ -115,7 +115,7 @@ Public Class Navireo
     ''' <summary>Loguje operatora po Id z odkodowanym hasłem; błędne dane = wyjątek.</summary>
     Public Sub Zaloguj(serwer As String, autentykacjaWindows As Integer, uzytkownik As String, uzytkownikHaslo As String, baza As String,
                        a As String, b As String, autentykacja As AutentykacjaEnum, operatorId As Integer, operatorHaslo As String)
-        S = New Sesja(serwer, baza, uzytkownik, uzytkownikHaslo, autentykacjaWindows <> 0, operatorId, operatorHaslo, False)
+        S = New Sesja(serwer, baza, uzytkownik, uzytkownikHaslo, autentykacjaWindows <> 0, operatorId, operatorHaslo)
     End Sub
 End Class
 
@@ -145,19 +145,22 @@ Friend Class Sesja
     Friend Podmiot As String
     Friend Ui As SynchronizationContext = SynchronizationContext.Current
 
-    ''' <summary>Łączy z bazą; operator aktywny, po Id albo "Nazwisko Imię"; hasło jak w uz_Haslo (zakodowane) albo odkodowane przez DbMan.</summary>
-    Sub New(serwer As String, baza As String, login As String, haslo As String, windows As Boolean, oper As Object, operHaslo As String, zakodowane As Boolean)
+    ''' <summary>Łączy z bazą; operator aktywny, po Id albo "Nazwisko Imię"; hasło jawne, porównane z uz_Haslo odkodowanym przez DbMan.</summary>
+    Sub New(serwer As String, baza As String, login As String, haslo As String, windows As Boolean, oper As Object, operHaslo As String)
         Dim b As New SqlConnectionStringBuilder With {.DataSource = serwer, .InitialCatalog = baza, .IntegratedSecurity = windows}
         If Not windows Then b.UserID = login : b.Password = haslo
         Polaczenie = New SqlConnection(b.ConnectionString)
         Polaczenie.Open()
         Dim t = Tabela("SELECT uz_Id, uz_Haslo FROM pd_Uzytkownik WHERE uz_Aktywny=1 AND (uz_Id=@p0 OR RTRIM(uz_Nazwisko+' '+uz_Imie)=@p1)", If(TypeOf oper Is Integer, oper, -1), oper.ToString)
-        If t.Rows.Count = 0 OrElse If(zakodowane, t.Rows(0)(1).ToString, New DbManLib.CoScrambler().Decode(t.Rows(0)(1).ToString, 16)) <> If(operHaslo, "") Then
+        If t.Rows.Count = 0 OrElse New DbManLib.CoScrambler().Decode(t.Rows(0)(1).ToString, 16) <> If(operHaslo, "") Then
             Polaczenie.Close()
             Throw New COMException("Nieprawidłowa nazwa lub hasło operatora.")
         End If
         OperatorId = t.Rows(0)(0)
-        MagazynId = Wartosc("SELECT MIN(mag_Id) FROM sl_Magazyn")
+        ' Sesja uruchomiona z Subiekta GT (zestawienie własne) otwiera się w magazynie hosta.
+        Dim host As Integer
+        MagazynId = If(Integer.TryParse(Environment.GetEnvironmentVariable("ZGT_COM_MAGAZYN"), host) AndAlso CInt(Wartosc("SELECT COUNT(*) FROM sl_Magazyn WHERE mag_Id=@p0", host)) > 0,
+                       host, CInt(Wartosc("SELECT MIN(mag_Id) FROM sl_Magazyn")))
         Podmiot = Wartosc("SELECT TOP 1 pd_Nazwa FROM pd__Podmiot").ToString
     End Sub
 
