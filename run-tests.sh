@@ -5,6 +5,8 @@ cd "$(dirname "$0")"
 export MONO_IOMAP=all
 dotnet build ZamowieniaGT.slnx -nologo -v q
 T=tests/ZamowieniaGT.Tests/bin/Debug/net48/ZamowieniaGT.Tests.exe
+# Własny HOME: rejestr użytkownika Mono (ustawienia programu) osobny dla testów.
+export HOME="$(mktemp -d)" INSERT_STUB_LOG="$HOME/InsERT-stub.log"
 if [ -z "${DISPLAY:-}" ]; then
   xvfb-run -a -s "-screen 0 1280x1024x24" mono "$T" "$@"
 else

@@ -15,6 +15,7 @@ Public Module Srodowisko
     Public Const Haslo As String = "Demo1234"
     Private _port As Integer = 0
     Private _dane As String
+    Private _wspolny As Boolean
 
     Public ReadOnly Property Serwer As String
         Get
@@ -43,6 +44,8 @@ Public Module Srodowisko
 
     Private Sub Uruchom()
         If _port > 0 Then Return
+        ' Podproces testu korzysta z instancji procesu nadrzędnego.
+        If Integer.TryParse(Environment.GetEnvironmentVariable("ZGT_TEST_PORT"), _port) Then _wspolny = True : Return
         Dim l As New TcpListener(IPAddress.Loopback, 0)
         l.Start() : _port = CType(l.LocalEndpoint, IPEndPoint).Port : l.Stop()
         _dane = Path.Combine(Path.GetTempPath(), "zgt-testy-" & _port)
@@ -54,8 +57,23 @@ Public Module Srodowisko
     End Sub
 
     Public Sub Zatrzymaj()
-        If _port > 0 Then Skrypt("stop") : _port = 0
+        If _port > 0 AndAlso Not _wspolny Then Skrypt("stop")
+        _port = 0
     End Sub
+
+    ''' <summary>
+    ''' Uruchamia metodę testu w osobnym procesie (gdy program kończy się przez End) z tą samą bazą;
+    ''' zwraca kod wyjścia i wypisany tekst.
+    ''' </summary>
+    Public Function Podproces(metoda As String, Optional sekundy As Integer = 120) As KeyValuePair(Of Integer, String)
+        Dim p As New ProcessStartInfo("mono", """" & GetType(Srodowisko).Assembly.Location & """ --dziecko " & metoda) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        p.EnvironmentVariables("ZGT_TEST_PORT") = If(Serwer <> "", _port.ToString, "")
+        Using pr = Process.Start(p)
+            Dim wyjscie As String = pr.StandardOutput.ReadToEnd()
+            If Not pr.WaitForExit(sekundy * 1000) Then pr.Kill()
+            Return New KeyValuePair(Of Integer, String)(pr.ExitCode, wyjscie)
+        End Using
+    End Function
 
     Private Sub Skrypt(arg As String)
         Dim p As New ProcessStartInfo("bash", """" & Path.Combine(Repo, "stubs", "SqlServer", "start.sh") & """ " & arg) With {.UseShellExecute = False}

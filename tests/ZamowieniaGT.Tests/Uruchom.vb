@@ -1,6 +1,5 @@
 Imports System.Reflection
 
-
 ''' <summary>
 ''' Uruchamia testy oznaczone &lt;Fact&gt; po kolei w wątku STA (WinForms pod Mono ma jeden wątek UI)
 ''' i kończy linią "N passed, N failed".
@@ -10,6 +9,14 @@ Public Module Uruchom
     <STAThread>
     Public Function Main(args As String()) As Integer
         Dim ok As Integer = 0, zle As Integer = 0
+        If args.Length = 2 AndAlso args(0) = "--dziecko" Then
+            ' Podproces: jedna metoda "Klasa.Metoda"; End programu kończy proces.
+            Dim n = args(1).Split("."c)
+            Dim t0 As Type = GetType(Uruchom).Assembly.GetTypes().First(Function(x) x.Name = n(0))
+            Dim m0 As MethodInfo = t0.GetMethod(n(1))
+            m0.Invoke(If(m0.IsStatic, Nothing, Activator.CreateInstance(t0)), Nothing)
+            Return 0
+        End If
         Dim filtr As String = If(args.Length > 0, args(0), "")
         For Each t As Type In GetType(Uruchom).Assembly.GetTypes().OrderBy(Function(x) x.Name)
             For Each m As MethodInfo In t.GetMethods().Where(Function(x) x.GetCustomAttributes(GetType(FactAttribute), False).Any()).OrderBy(Function(x) x.MetadataToken)
