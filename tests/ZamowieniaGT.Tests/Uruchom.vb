@@ -30,6 +30,8 @@ Public Module Uruchom
                 End Try
             Next
         Next
+        ' Okna zamknięte tutaj, nie przez finalizator Mono przy wyjściu (tam Dispose okna z właścicielem pada).
+        For Each fm As Form In Application.OpenForms.Cast(Of Form).ToList() : fm.Dispose() : Next
         Srodowisko.Zatrzymaj()
         Console.WriteLine(ok & " passed, " & zle & " failed")
         Return If(zle = 0 AndAlso ok > 0, 0, 1)
