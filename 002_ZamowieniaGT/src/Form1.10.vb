@@ -56,7 +56,7 @@ Partial Public Class Form1
 
                 If DokParDst.WOdbId > 0 Then
                     WOdbId = DokParDst.WOdbId
-                ElseIf DokParDst.WKhId = -1 Then
+                ElseIf DokParDst.WOdbId = -1 Then
                     If DokParSrc.JestKontrahent AndAlso Not IsDBNull(oDokSrc.OdbiorcaId) AndAlso oDokSrc.OdbiorcaId > 0 Then _
                        WOdbId = oDokSrc.OdbiorcaId
                 ElseIf DokParDst.WOdbId = -2 AndAlso Not String.IsNullOrEmpty(DokParDst.WOdbPoleWlasne) Then
