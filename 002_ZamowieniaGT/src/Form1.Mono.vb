@@ -3,13 +3,15 @@ Partial Public Class Form1
 
     ' Mono's DataGridView makes no column for a Byte() column of the DataTable (cast (null as image)
     ' AS status/rezerwacja/flw) and cannot paint DBNull in an image column, so those columns are
-    ' added here as image columns and an empty cell shows an empty picture.
+    ' added here as image columns in the query's order, as generated columns would be, and an empty
+    ' cell shows an empty picture.
     Private Shared ReadOnly PustyObraz As New Bitmap(1, 1)
 
     Private Sub DGVdane_KolumnyObrazow(sender As Object, e As EventArgs) Handles DGVdane.DataSourceChanged
         For Each c As DataColumn In DTDok.Columns
-            If c.DataType Is GetType(Byte()) AndAlso Not DGVdane.Columns.Contains(c.ColumnName) Then
-                DGVdane.Columns.Add(New DataGridViewImageColumn With {.Name = c.ColumnName, .DataPropertyName = c.ColumnName})
+            If c.DataType Is GetType(Byte()) Then
+                If DGVdane.Columns.Contains(c.ColumnName) Then DGVdane.Columns.Remove(c.ColumnName)
+                DGVdane.Columns.Insert(Math.Min(c.Ordinal, DGVdane.Columns.Count), New DataGridViewImageColumn With {.Name = c.ColumnName, .DataPropertyName = c.ColumnName})
             End If
         Next
     End Sub

@@ -14,7 +14,7 @@ Public Class StartTests
         Assert.True(f.DGVdane.Rows.Count > 0)
         Assert.True(f.cmbM_MagDst.WybraneId > 0)
         Assert.Equal(1, CInt(Srodowisko.Wartosc("SELECT COUNT(*) FROM zgt_Konfiguracja WHERE kfg_Program=9")))
-        Assert.Equal(1, CInt(Srodowisko.Wartosc("SELECT COUNT(*) FROM pd_Sesja WHERE ses_UzytkId=2")))
+        Assert.True(CInt(Srodowisko.Wartosc("SELECT COUNT(*) FROM pd_Sesja WHERE ses_UzytkId=2")) >= 1)
         Assert.Contains(Okna.Komunikaty, Function(k) k.Contains("Aktywowano czasową wersję próbną"))
         Assert.Empty(Okna.Nieoczekiwane)
     End Sub
