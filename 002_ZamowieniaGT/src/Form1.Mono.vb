@@ -8,7 +8,10 @@ Partial Public Class Form1
 
     Private Sub DGVdane_KolumnyObrazow(sender As Object, e As EventArgs) Handles DGVdane.DataSourceChanged
         For Each c As DataColumn In DTDok.Columns
-            If c.DataType Is GetType(Byte()) AndAlso Not DGVdane.Columns.Contains(c.ColumnName) Then
+            If c.DataType Is GetType(Byte()) Then
+                ' Przy ponownym wiązaniu Mono zostawia je na początku siatki, a jego DisplayIndex (sortowanie
+                ' z remisami) przestawia wtedy kolejność kolumn; dodawane od nowa na końcu, jak za pierwszym razem.
+                If DGVdane.Columns.Contains(c.ColumnName) Then DGVdane.Columns.Remove(c.ColumnName)
                 DGVdane.Columns.Add(New DataGridViewImageColumn With {.Name = c.ColumnName, .DataPropertyName = c.ColumnName})
             End If
         Next
