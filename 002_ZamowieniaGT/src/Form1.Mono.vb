@@ -7,10 +7,15 @@ Partial Public Class Form1
     Private Shared ReadOnly PustyObraz As New Bitmap(1, 1)
 
     Private Sub DGVdane_KolumnyObrazow(sender As Object, e As EventArgs) Handles DGVdane.DataSourceChanged
+        ' Mono keeps SortedColumn on a column it has removed, so a later reload would sort again by a column
+        ' dropped with gridresize; it is cleared as .NET clears it.
+        If DGVdane.SortedColumn IsNot Nothing AndAlso Not DGVdane.Columns.Contains(DGVdane.SortedColumn) Then
+            GetType(DataGridView).GetField("sortedColumn", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(DGVdane, Nothing)
+        End If
         For Each c As DataColumn In DTDok.Columns
             If c.DataType Is GetType(Byte()) Then
-                ' Przy ponownym wiązaniu Mono zostawia je na początku siatki, a jego DisplayIndex (sortowanie
-                ' z remisami) przestawia wtedy kolejność kolumn; dodawane od nowa na końcu, jak za pierwszym razem.
+                ' On a rebind Mono leaves them at the front, where its DisplayIndex (a sort with ties) mixes up
+                ' the column order; they are added anew at the end, as on the first bind.
                 If DGVdane.Columns.Contains(c.ColumnName) Then DGVdane.Columns.Remove(c.ColumnName)
                 DGVdane.Columns.Add(New DataGridViewImageColumn With {.Name = c.ColumnName, .DataPropertyName = c.ColumnName})
             End If
