@@ -63,7 +63,7 @@ Public Class ListaTests
         f.ReloadZamowienia(True, False)
     End Sub
 
-    ''' <summary>Konfiguracja (okno programu): flagi i pojedynczy magazyn źródłowy (VBool5, VBool9) włączone albo wyłączone.</summary>
+    ''' <summary>Okno Konfiguracja: flagi (VBool5) i jeden magazyn źródłowy (VBool9) włączone albo wyłączone.</summary>
     Private Shared Sub Konfiguracja(f As Form1, wlacz As Boolean)
         Okna.Gdy(Of fm_konfiguracja)(
             Sub(k)
@@ -469,7 +469,6 @@ Public Class ListaTests
         Assert.Equal(GT_WyborDaty.RodzajOkresuEnum.BiezacyMiesiac, g.GTOkres.WybranyRodzajOkresu)
         Assert.Equal({2, 1, 1, 4}, {g.cmbM_status.WybraneId, g.cmbM_terminowe.WybraneId, g.cmbM_Rezerwacja.WybraneId, g.cmbM_kategoria.WybraneId})
         Assert.False(g.ch_OznaczZrealizowane.Checked)
-        g.ch_OznaczZrealizowane.Checked = True
         g.cmbM_rodzaj_src.WybierzOpcjeID(3)
         g.cmbM_status.WybierzOpcjeID(2)
         g.Close()
@@ -478,6 +477,8 @@ Public Class ListaTests
         Assert.Equal({1, -1, -1, 4}, {h.cmbM_status.WybraneId, h.cmbM_terminowe.WybraneId, h.cmbM_Rezerwacja.WybraneId, h.cmbM_kategoria.WybraneId})
         Assert.Empty(Okna.Nieoczekiwane.Skip(bylo))
         Przywroc(h)
+        Form1.RegPath.WriteRegConfigKey("Kategoria", -1) ' rejestr też bez zmian dla dalszych startów
+        Form1.RegPath.WriteRegConfigKey("OkresDokumentow", 7)
     End Sub
 
 End Class
