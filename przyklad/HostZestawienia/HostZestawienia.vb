@@ -3,7 +3,7 @@ Imports ZestManLib
 ' Przykład części Subiekta GT przy zestawieniu własnym: tworzy wtyczkę (ZestManLib.dll obok, z programem)
 ' po ProgId i woła Wykonaj z połączeniem bazy demo, operatorem i magazynem.
 ' Argumenty: serwer, baza, login, hasło, id operatora, id magazynu.
-Module HostZestawienia
+Public Module HostZestawienia
 
     ''' <summary>Połączenie ADO hosta – wtyczka czyta z niego tylko ConnectionString.</summary>
     Public Class PolaczenieAdo

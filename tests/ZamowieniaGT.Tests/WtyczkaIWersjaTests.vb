@@ -119,7 +119,10 @@ Public Class WtyczkaIWersjaTests
         Dim ostatnia As Object = Srodowisko.Wartosc("SELECT MAX(ses_Id) FROM pd_Sesja")
         Dim wtyczka = CType(CreateObject("ZestManLib.ZamowieniaGT"), IZestawienieWlasne)
         Assert.Equal(ZestawienieZamowieniaGT.ProgramSubiektGT, wtyczka.Programy)
-        wtyczka.Wykonaj(New DaneHosta With {.OperatorId = "1", .Magazyn = 3})
+        ' Dane hosta jak w przykładzie przyklad/HostZestawienia.
+        Dim dane As New HostZestawienia.HostZestawienia.DaneZestawienia With {.OperatorId = "1", .Magazyn = 3}
+        dane.Polaczenie.ConnectionString = "Provider=SQLOLEDB.1;Data Source=" & Srodowisko.Serwer & ";Initial Catalog=" & Srodowisko.Baza & ";User ID=" & Srodowisko.Login & ";Password=" & Srodowisko.Haslo
+        wtyczka.Wykonaj(dane)
         Dim p As Process = CType(wtyczka, ZestawienieZamowieniaGT).Proces
         Try
             Assert.True(Okna.Czekaj(Function() CInt(KonfiguracjaTests.Sql("SELECT COUNT(*) FROM pd_Sesja WHERE ses_Id > @p0 AND ses_UzytkId=1", ostatnia)) > 0, 60), "Brak sesji operatora hosta")
@@ -150,39 +153,6 @@ Public Class WtyczkaIWersjaTests
         Dim f As Form1 = ProgramTestowy.Uruchomiony()
         Console.WriteLine("ComRun=" & Form1.ComRun & " operator=" & f.Myconn.GTUserId & " magazyn=" & f.Myconn.GTMagazynId & " docelowy=" & f.cmbM_MagDst.WybraneId)
     End Sub
-
-    ''' <summary>Dane zestawienia od hosta: połączenie ADO (ConnectionString), operator, magazyn.</summary>
-    Public Class DaneHosta
-        Implements IZestawienieComDane
-        Public OperatorId As String
-        Public Magazyn As Integer
-
-        Public ReadOnly Property Connection As Object Implements IZestawienieComDane.Connection
-            Get
-                Return New With {.ConnectionString = "Provider=SQLOLEDB.1;Persist Security Info=True;Data Source=" & Srodowisko.Serwer & ";Initial Catalog=" & Srodowisko.Baza & ";User ID=" & Srodowisko.Login & ";Password=" & Srodowisko.Haslo}
-            End Get
-        End Property
-        Public ReadOnly Property Program As Integer Implements IZestawienieComDane.Program
-            Get
-                Return ZestawienieZamowieniaGT.ProgramSubiektGT
-            End Get
-        End Property
-        Public ReadOnly Property WersjaBazyDanych As String Implements IZestawienieComDane.WersjaBazyDanych
-            Get
-                Return ""
-            End Get
-        End Property
-        Public ReadOnly Property PersonelIdentyfikator As String Implements IZestawienieComDane.PersonelIdentyfikator
-            Get
-                Return OperatorId
-            End Get
-        End Property
-        Public ReadOnly Property MagazynId As Integer Implements IZestawienieComDane.MagazynId
-            Get
-                Return Magazyn
-            End Get
-        End Property
-    End Class
 
     ''' <summary>
     ''' Job 15: zapisana wersja (kfg_VMoney4) niższa – pytanie; Nie kończy program bez zmiany, Tak podnosi
