@@ -49,6 +49,7 @@ Friend Class OknoDokumentu
     Private Sub Zapisz(sender As Object, e As EventArgs)
         Try
             Siatka.EndEdit()
+            BindingContext(Tabela).EndCurrentEdit()
             For Each r As DataRow In Tabela.Rows
                 If r.RowState = DataRowState.Deleted Then
                     CType(r("Poz", DataRowVersion.Original), SuPozycja).Usun()
