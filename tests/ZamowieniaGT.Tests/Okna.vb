@@ -68,7 +68,14 @@ Public Module Okna
             Dim o = Odpowiedzi.FirstOrDefault(Function(x) x.Key(f))
             If o.Key IsNot Nothing Then
                 Odpowiedzi.Remove(o)
-                f.BeginInvoke(o.Value, f)
+                ' Błąd w odpowiedzi zamyka okno, żeby test nie czekał bez końca.
+                f.BeginInvoke(New Action(Sub()
+                                             Try
+                                                 o.Value.Invoke(f)
+                                             Catch ex As Exception
+                                                 Nieoczekiwane.Add("Błąd odpowiedzi: " & ex.Message) : f.Close()
+                                             End Try
+                                         End Sub))
             ElseIf JestKomunikatem(f) AndAlso Date.Now - Widziane(f) > TimeSpan.FromSeconds(3) Then
                 Nieoczekiwane.Add(TekstOkna(f))
                 f.Close()
