@@ -57,7 +57,7 @@ Public Module Srodowisko
     End Sub
 
     Public Sub Zatrzymaj()
-        If _port > 0 AndAlso Not _wspolny Then Skrypt("stop")
+        If _port > 0 AndAlso Not _wspolny Then Skrypt("stop") : Directory.Delete(_dane, True)
         _port = 0
     End Sub
 
