@@ -4,12 +4,17 @@ Imports ZamowieniaGT
 ''' <summary>Dane testu: własne dokumenty źródłowe (przez sesję Sfery programu) i zaznaczanie ich na liście.</summary>
 Public Module DaneTestowe
 
-    ''' <summary>Zapisuje nowy dokument (np. f.OSF.DokManager().DodajZK()) z pozycjami (towar, ilość) i zwraca jego id.</summary>
+    ''' <summary>
+    ''' Zapisuje nowy dokument (np. f.OSF.DokManager().DodajZK()) z pozycjami {towar, ilość[, cena netto[, rabat]]}
+    ''' i zwraca jego id.
+    ''' </summary>
     Public Function NowyDokument(f As Form1, dok As SuDokument, kontrahentId As Integer, ParamArray pozycje As Integer()()) As Integer
         If kontrahentId > 0 Then dok.KontrahentId = kontrahentId
         For Each p In pozycje
             Dim poz As SuPozycja = dok.Pozycje.Dodaj(p(0))
             poz.IloscJm = p(1)
+            If p.Length > 2 Then poz.CenaNettoPrzedRabatem = p(2)
+            If p.Length > 3 Then poz.RabatProcent = p(3)
         Next
         dok.Przelicz()
         dok.Zapisz()

@@ -48,7 +48,7 @@ Public Class KonfiguracjaTests
         ProgramTestowy.Uruchomiony()
         Try
             Srodowisko.Wykonaj("DELETE FROM zgt_Konfiguracja WHERE kfg_Program=9")
-            Dim w As String = Podproces("KonfiguracjaTests.Start")
+            Dim w As String = Srodowisko.Podproces("KonfiguracjaTests.Start").Value
             Assert.Contains("DZIALA", w)
             Assert.DoesNotContain("wersję programu", w)
             Using c = Srodowisko.Polaczenie()
@@ -76,30 +76,30 @@ Public Class KonfiguracjaTests
         Dim start As Object = Srodowisko.Wartosc("SELECT prb_DataStartu FROM zgt_Proba WHERE prb_Program=9")
         Try
             Srodowisko.Wykonaj("DELETE FROM zgt_Proba WHERE prb_Program=9")
-            Dim w As String = Podproces("KonfiguracjaTests.Start")
+            Dim w As String = Srodowisko.Podproces("KonfiguracjaTests.Start").Value
             Assert.Contains("Aktywowano czasową wersję próbną", w)
             Assert.Contains("do dnia: " & dzis.AddDays(29).ToString("dd.MM.yyyy"), w)
             Assert.Contains("DZIALA Demo=False WerDem=False", w)
             Assert.Equal(dzis, CDate(Srodowisko.Wartosc("SELECT prb_DataStartu FROM zgt_Proba WHERE prb_Program=9")))
 
-            Sql("UPDATE zgt_Proba SET prb_DataStartu=@p0 WHERE prb_Program=9", dzis.AddDays(-29))
-            w = Podproces("KonfiguracjaTests.Start")
+            Srodowisko.Wykonaj("UPDATE zgt_Proba SET prb_DataStartu=@p0 WHERE prb_Program=9", dzis.AddDays(-29))
+            w = Srodowisko.Podproces("KonfiguracjaTests.Start").Value
             Assert.Contains("Uruchomiono wersję testową programu", w)
             Assert.Contains("do dnia: " & dzis.ToString("dd.MM.yyyy"), w)
             Assert.Contains("DZIALA Demo=False WerDem=False", w)
 
-            Sql("UPDATE zgt_Proba SET prb_DataStartu=@p0 WHERE prb_Program=9", dzis.AddDays(-30))
-            w = Podproces("KonfiguracjaTests.Start")
+            Srodowisko.Wykonaj("UPDATE zgt_Proba SET prb_DataStartu=@p0 WHERE prb_Program=9", dzis.AddDays(-30))
+            w = Srodowisko.Podproces("KonfiguracjaTests.Start").Value
             Assert.Contains("Minął czas testowy", w)
             Assert.Contains("DZIALA Demo=True WerDem=True", w)
 
-            Sql("UPDATE pd__Podmiot SET pd_NIP=@p0", "111-111-11-11")
-            w = Podproces("KonfiguracjaTests.Start")
+            Srodowisko.Wykonaj("UPDATE pd__Podmiot SET pd_NIP=@p0", "111-111-11-11")
+            w = Srodowisko.Podproces("KonfiguracjaTests.Start").Value
             Assert.Contains("DZIALA Demo=False WerDem=False", w)
             Assert.DoesNotContain("[komunikat]", w)
         Finally
-            Sql("UPDATE pd__Podmiot SET pd_NIP=@p0", nip)
-            Sql("UPDATE zgt_Proba SET prb_DataStartu=@p0 WHERE prb_Program=9", start)
+            Srodowisko.Wykonaj("UPDATE pd__Podmiot SET pd_NIP=@p0", nip)
+            Srodowisko.Wykonaj("UPDATE zgt_Proba SET prb_DataStartu=@p0 WHERE prb_Program=9", start)
         End Try
     End Sub
 
@@ -177,26 +177,6 @@ Public Class KonfiguracjaTests
         Dim fm As New fm_konfiguracja_bazy
         Assert.True(fm.Init(f, fm_konfiguracja_bazy.RodzajUzyciaEnum.OknoWyboruBazyIZapisaniaDanych, Form1.Reg_Proj, Form1.Reg_Proj_XML, fm_konfiguracja_bazy.RodzajBazLoginEnum.LoginSubiektDbManager, "", "", "", False, fm_konfiguracja_bazy.ZapiszWybranaBazeEnum.NieZapisujWybranejBazy))
         Return fm
-    End Function
-
-    ''' <summary>Zapytanie z parametrami @p0, @p1…; zwraca pierwszą wartość wyniku.</summary>
-    Friend Shared Function Sql(zapytanie As String, ParamArray wartosci As Object()) As Object
-        Using c = Srodowisko.Polaczenie(), k As New SqlCommand(zapytanie, c)
-            For i As Integer = 0 To wartosci.Length - 1
-                k.Parameters.AddWithValue("@p" & i, wartosci(i))
-            Next
-            Return k.ExecuteScalar()
-        End Using
-    End Function
-
-    ''' <summary>Metoda testu w podprocesie; usuwa sesje pd_Sesja, które po sobie zostawił.</summary>
-    Friend Shared Function Podproces(metoda As String) As String
-        Dim ostatnia As Object = Srodowisko.Wartosc("SELECT MAX(ses_Id) FROM pd_Sesja")
-        Try
-            Return Srodowisko.Podproces(metoda).Value
-        Finally
-            Sql("DELETE FROM pd_Sesja WHERE ses_Id > @p0", ostatnia)
-        End Try
     End Function
 
 End Class

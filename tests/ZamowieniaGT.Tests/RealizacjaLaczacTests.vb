@@ -274,16 +274,11 @@ Public Class RealizacjaLaczacTests
 
     ''' <summary>Zapisuje ZK kontrahenta w MAG z pozycjami {towar, ilość, cena netto[, rabat]}; ustaw: nagłówek przed pozycjami.</summary>
     Private Shared Function NoweZk(kh As Integer, ustaw As Action(Of SuDokument), ParamArray poz As Integer()()) As Integer
-        Dim d As SuDokument = ProgramTestowy.Uruchomiony().OSF.DokManager().DodajZK()
+        Dim f As Form1 = ProgramTestowy.Uruchomiony()
+        Dim d As SuDokument = f.OSF.DokManager().DodajZK()
         d.KontrahentId = kh
         If ustaw IsNot Nothing Then ustaw(d)
-        For Each p In poz
-            Dim q = d.Pozycje.Dodaj(p(0))
-            q.IloscJm = p(1) : q.CenaNettoPrzedRabatem = p(2)
-            If p.Length > 3 Then q.RabatProcent = p(3)
-        Next
-        d.Przelicz() : d.Zapisz()
-        Return CInt(d.Identyfikator)
+        Return DaneTestowe.NowyDokument(f, d, 0, poz)
     End Function
 
     ''' <summary>Cała kwota ZK w jednej formie płatności (kolumna kwoty i dodatkowe kolumny).</summary>

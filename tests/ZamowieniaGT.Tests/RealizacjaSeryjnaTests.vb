@@ -13,13 +13,6 @@ Public Class RealizacjaSeryjnaTests
         Return DaneTestowe.NowyDokument(f, f.OSF.DokManager().DodajZK(), kh, poz)
     End Function
 
-    Private Sub Sql(zapytanie As String, ParamArray p As Object())
-        Using c = Srodowisko.Polaczenie(), k As New SqlCommand(zapytanie, c)
-            For i As Integer = 0 To p.Length - 1 : k.Parameters.AddWithValue("@p" & i, p(i)) : Next
-            k.ExecuteNonQuery()
-        End Using
-    End Sub
-
     Private Function Wiersz(zapytanie As String) As DataRow
         Dim t As New DataTable
         Using c = Srodowisko.Polaczenie(), a As New SqlDataAdapter(zapytanie, c)
@@ -74,7 +67,7 @@ Public Class RealizacjaSeryjnaTests
         Dim zk = DaneTestowe.NowyDokument(f, dok, 1, {1, 2})
         Dim nr As String = Srodowisko.Wartosc("SELECT dok_NrPelny FROM dok__Dokument WHERE dok_Id=" & zk)
         Dim wzorzec As Integer
-        Sql("INSERT INTO wy_WzDomyslny (wzd_Typ, wzd_WzorzecId, wzd_NazwaKomputera) VALUES (101, 20, @p0)", Environment.MachineName)
+        Srodowisko.Wykonaj("INSERT INTO wy_WzDomyslny (wzd_Typ, wzd_WzorzecId, wzd_NazwaKomputera) VALUES (101, 20, @p0)", Environment.MachineName)
         Dim oznacz = f.ch_OznaczZrealizowane.Checked
         f.ch_OznaczZrealizowane.Checked = True
         Dim log As String
@@ -204,7 +197,7 @@ Public Class RealizacjaSeryjnaTests
         Dim dok = f.OSF.DokManager().DodajZK()
         dok.OdbiorcaId = 2
         Dim a = DaneTestowe.NowyDokument(f, dok, 1, {1, 1}), b = NoweZK(f, 1, {1, 1})
-        Sql("INSERT INTO pw_Dane (pwd_TypObiektu, pwd_IdObiektu, pwd_Kontrahent01) VALUES (-8, @p0, 3)", a)
+        Srodowisko.Wykonaj("INSERT INTO pw_Dane (pwd_TypObiektu, pwd_IdObiektu, pwd_Kontrahent01) VALUES (-8, @p0, 3)", a)
         Dim log = Realizuj(f, NaFS, Sub(d)
                                       d.cmbM_KhWybor.WybierzOpcjeID(4) : d.cmbM_KhPole.WybierzOpcjeID(1)
                                       d.ch_Cesja.Checked = True
@@ -248,14 +241,13 @@ Public Class RealizacjaSeryjnaTests
         Dim f = ProgramTestowy.Uruchomiony()
         Assert.False(f.bt_LPCPa.Visible)
         Dim zk = NoweZK(f, 1, {1, 1}, {9, 2})
-        Dim nip = Srodowisko.Wartosc("SELECT pd_NIP FROM pd__Podmiot"), sesja = Liczba("SELECT MAX(ses_Id) FROM pd_Sesja")
-        Sql("UPDATE pd__Podmiot SET pd_NIP=@p0", "671-020-07-05")
+        Dim nip = Srodowisko.Wartosc("SELECT pd_NIP FROM pd__Podmiot")
+        Srodowisko.Wykonaj("UPDATE pd__Podmiot SET pd_NIP=@p0", "671-020-07-05")
         Dim w As KeyValuePair(Of Integer, String)
         Try
             w = Srodowisko.Podproces("RealizacjaSeryjnaTests.ParagonLPC")
         Finally
-            Sql("UPDATE pd__Podmiot SET pd_NIP=@p0", nip)
-            Srodowisko.Wykonaj("DELETE FROM pd_Sesja WHERE ses_Id>" & sesja)
+            Srodowisko.Wykonaj("UPDATE pd__Podmiot SET pd_NIP=@p0", nip)
         End Try
         Assert.True(w.Key = 0, w.Value)
         Assert.Contains("LPC widoczne: True", w.Value)

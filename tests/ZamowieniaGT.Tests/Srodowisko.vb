@@ -30,16 +30,18 @@ Public Module Srodowisko
         Return c
     End Function
 
-    Public Function Wartosc(sql As String) As Object
+    ''' <summary>Zapytanie z parametrami @p0, @p1…; zwraca pierwszą wartość wyniku.</summary>
+    Public Function Wartosc(sql As String, ParamArray wartosci As Object()) As Object
         Using c = Polaczenie(), k As New SqlCommand(sql, c)
+            For i As Integer = 0 To wartosci.Length - 1
+                k.Parameters.AddWithValue("@p" & i, wartosci(i))
+            Next
             Return k.ExecuteScalar()
         End Using
     End Function
 
-    Public Sub Wykonaj(sql As String)
-        Using c = Polaczenie(), k As New SqlCommand(sql, c)
-            k.ExecuteNonQuery()
-        End Using
+    Public Sub Wykonaj(sql As String, ParamArray wartosci As Object())
+        Wartosc(sql, wartosci)
     End Sub
 
     Private Sub Uruchom()

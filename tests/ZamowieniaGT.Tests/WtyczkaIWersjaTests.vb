@@ -13,7 +13,7 @@ Public Class WtyczkaIWersjaTests
     Public Sub PokazIPoprawDokument()
         Dim f As Form1 = ProgramTestowy.Uruchomiony()
         Dim id As Integer = DaneTestowe.NowyDokument(f, f.OSF.DokManager().DodajZK(), 1, {1, 2})
-        Dim brutto As Decimal = CDec(KonfiguracjaTests.Sql("SELECT dok_WartBrutto FROM dok__Dokument WHERE dok_Id=@p0", id))
+        Dim brutto As Decimal = CDec(Srodowisko.Wartosc("SELECT dok_WartBrutto FROM dok__Dokument WHERE dok_Id=@p0", id))
         f.ReloadZamowienia(False, False)
         Dim wiersz = Function() f.DGVdane.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("dok_id").Value) = id)
         f.DGVdane.ClearSelection()
@@ -39,8 +39,8 @@ Public Class WtyczkaIWersjaTests
                 Okna.Kliknij(o, "Zapisz")
             End Sub)
         f.MnuPoprawDok.PerformClick()
-        Assert.Equal(3D, CDec(KonfiguracjaTests.Sql("SELECT ob_Ilosc FROM dok_Pozycja WHERE ob_DokHanId=@p0", id)))
-        Dim nowe As Decimal = CDec(KonfiguracjaTests.Sql("SELECT dok_WartBrutto FROM dok__Dokument WHERE dok_Id=@p0", id))
+        Assert.Equal(3D, CDec(Srodowisko.Wartosc("SELECT ob_Ilosc FROM dok_Pozycja WHERE ob_DokHanId=@p0", id)))
+        Dim nowe As Decimal = CDec(Srodowisko.Wartosc("SELECT dok_WartBrutto FROM dok__Dokument WHERE dok_Id=@p0", id))
         Assert.Equal(brutto * 3 / 2, nowe)
         Assert.Equal(nowe, CDec(wiersz().Cells("dok_WartBrutto").Value))
     End Sub
@@ -125,13 +125,12 @@ Public Class WtyczkaIWersjaTests
         wtyczka.Wykonaj(dane)
         Dim p As Process = CType(wtyczka, ZestawienieZamowieniaGT).Proces
         Try
-            Assert.True(Okna.Czekaj(Function() CInt(KonfiguracjaTests.Sql("SELECT COUNT(*) FROM pd_Sesja WHERE ses_Id > @p0 AND ses_UzytkId=1", ostatnia)) > 0, 60), "Brak sesji operatora hosta")
+            Assert.True(Okna.Czekaj(Function() CInt(Srodowisko.Wartosc("SELECT COUNT(*) FROM pd_Sesja WHERE ses_Id > @p0 AND ses_UzytkId=1", ostatnia)) > 0, 60), "Brak sesji operatora hosta")
         Finally
             If Not p.HasExited Then p.Kill()
-            KonfiguracjaTests.Sql("DELETE FROM pd_Sesja WHERE ses_Id > @p0", ostatnia)
         End Try
 
-        Dim w As String = KonfiguracjaTests.Podproces("WtyczkaIWersjaTests.StartZSubiekta")
+        Dim w As String = Srodowisko.Podproces("WtyczkaIWersjaTests.StartZSubiekta").Value
         Assert.Contains("ComRun=True operator=2 magazyn=3 docelowy=3", w)
         Assert.DoesNotContain("OKNO", w)
     End Sub
@@ -165,17 +164,17 @@ Public Class WtyczkaIWersjaTests
         Dim wersjaWBazie = Function() CInt(Srodowisko.Wartosc("SELECT kfg_VMoney4 FROM zgt_Konfiguracja WHERE kfg_Program=9 AND kfg_Zestaw=1"))
         Try
             Srodowisko.Wykonaj("UPDATE zgt_Konfiguracja SET kfg_VMoney4=405 WHERE kfg_Program=9")
-            Dim w As String = KonfiguracjaTests.Podproces("WtyczkaIWersjaTests.StartNie")
+            Dim w As String = Srodowisko.Podproces("WtyczkaIWersjaTests.StartNie").Value
             Assert.Contains("Uruchomiono nowszą wersję programu", w)
             Assert.DoesNotContain("DZIALA", w)
             Assert.Equal(405, wersjaWBazie())
-            w = KonfiguracjaTests.Podproces("WtyczkaIWersjaTests.StartTak")
+            w = Srodowisko.Podproces("WtyczkaIWersjaTests.StartTak").Value
             Assert.Contains("Uruchomiono nowszą wersję programu", w)
             Assert.Contains("DZIALA", w)
             Assert.Equal(Form1.Reg_Proj_Wersja_Int, wersjaWBazie())
 
             Srodowisko.Wykonaj("UPDATE zgt_Konfiguracja SET kfg_VMoney4=407 WHERE kfg_Program=9")
-            w = KonfiguracjaTests.Podproces("WtyczkaIWersjaTests.StartNie")
+            w = Srodowisko.Podproces("WtyczkaIWersjaTests.StartNie").Value
             Assert.Contains("Uruchomiono starszą wersję programu", w)
             Assert.Contains("(wersja: 407)", w)
             Assert.Contains("Czy otworzyć stronę WWW", w)
