@@ -95,9 +95,13 @@ Public Class fm_konfiguracja_bazy
         com_GTUserID = CInt(Zmienna(ZestManLib.ZestawienieZamowieniaGT.ZmiennaOperator))
         com_GTMagId = CInt(Zmienna(ZestManLib.ZestawienieZamowieniaGT.ZmiennaMagazyn))
         Using c As SqlConnection = Polaczenie(Zmienna(ZestManLib.ZestawienieZamowieniaGT.ZmiennaBaza))
-            If sql_Select(c, True, dt, "SELECT RTRIM(uz_Nazwisko + ' ' + uz_Imie) AS uz_NazwiskoImie, uz_Haslo FROM pd_Uzytkownik WHERE uz_Id = @id",
-                          "Błąd odczytu operatora Subiekta GT", {New SqlParameter("@id", com_GTUserID)}, 30, Nothing) AndAlso dt.Rows.Count = 1 _
-               AndAlso GT_DekodujHaslo.InsertGT_DecodePassword(dt.Rows(0)("uz_Haslo").ToString, com_GTUserPasswd) Then
+            If Not sql_Select(c, True, dt, "SELECT RTRIM(uz_Nazwisko + ' ' + uz_Imie) AS uz_NazwiskoImie, uz_Haslo FROM pd_Uzytkownik WHERE uz_Id = @id AND uz_Aktywny = 1",
+                              "Błąd odczytu operatora Subiekta GT", {New SqlParameter("@id", com_GTUserID)}, 30, Nothing) Then Exit Sub
+            If dt.Rows.Count <> 1 Then
+                blad("Nie znaleziono aktywnego operatora Subiekta GT o identyfikatorze " & com_GTUserID & " w bazie " & c.Database)
+            ElseIf Not GT_DekodujHaslo.InsertGT_DecodePassword(dt.Rows(0)("uz_Haslo").ToString, com_GTUserPasswd) Then
+                blad("Nie udało się odkodować hasła operatora Subiekta GT (DbMan)")
+            Else
                 com_GTUserNazwiskoImie = dt.Rows(0)("uz_NazwiskoImie").ToString
                 SQLWybranaBaza = c.Database
                 fmResult = True

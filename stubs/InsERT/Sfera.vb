@@ -157,10 +157,8 @@ Friend Class Sesja
             Throw New COMException("Nieprawidłowa nazwa lub hasło operatora.")
         End If
         OperatorId = t.Rows(0)(0)
-        ' Sesja uruchomiona z Subiekta GT (zestawienie własne) otwiera się w magazynie hosta.
-        Dim host As Integer
-        MagazynId = If(Integer.TryParse(Environment.GetEnvironmentVariable("ZGT_COM_MAGAZYN"), host) AndAlso CInt(Wartosc("SELECT COUNT(*) FROM sl_Magazyn WHERE mag_Id=@p0", host)) > 0,
-                       host, CInt(Wartosc("SELECT MIN(mag_Id) FROM sl_Magazyn")))
+        ' Każda sesja otwiera się w pierwszym magazynie bazy (najniższe mag_Id).
+        MagazynId = CInt(Wartosc("SELECT MIN(mag_Id) FROM sl_Magazyn"))
         Podmiot = Wartosc("SELECT TOP 1 pd_Nazwa FROM pd__Podmiot").ToString
     End Sub
 

@@ -140,7 +140,7 @@ Public Class KonfiguracjaTests
     End Sub
 
     ''' <summary>
-    ''' Okno bazy (fm_konfiguracja_bazy jak w start_subiekt): OK bez bazy – komunikat, okno zostaje; potem
+    ''' Okno bazy (fm_konfiguracja_bazy jak w start_subiekt): złe hasło SQL – tekst błędu serwera raz; OK bez bazy – komunikat, okno zostaje; potem
     ''' wybrana baza trafia do Myconn, a rejestr dostaje serwer i login – bez hasła i bazy, więc przy
     ''' następnym starcie okno jest wypełnione, a SQLWybranaBaza pusta (okno pokaże się znowu).
     ''' </summary>
@@ -151,10 +151,13 @@ Public Class KonfiguracjaTests
         reg.WriteRegConfigKey("SQLSerwer", "") : reg.WriteRegConfigKey("SQLLogin", "")
         Dim fm As fm_konfiguracja_bazy = NoweOknoBazy(f)
         Okna.Komunikat("wybierz bazę danych", "OK")
+        Okna.Komunikat("Login failed", "OK")
         Okna.Gdy(Of fm_konfiguracja_bazy)(
             Sub(o)
                 o.tx_Serwer.Text = Srodowisko.Serwer
                 o.tx_Login.Text = Srodowisko.Login
+                o.tx_Haslo.Text = "zle"
+                o.bt_Bazy.PerformClick()
                 o.tx_Haslo.Text = Srodowisko.Haslo
                 o.bt_OK.PerformClick()
                 o.bt_Bazy.PerformClick()
@@ -163,6 +166,8 @@ Public Class KonfiguracjaTests
             End Sub)
         fm.ShowDialog(f)
         Assert.Contains(Okna.Komunikaty, Function(k) k.Contains("Podaj serwer i wybierz bazę danych"))
+        Dim zleHaslo As String = Okna.Komunikaty.Last(Function(k) k.Contains("Login failed"))
+        Assert.Equal(1, zleHaslo.Split({"Login failed"}, StringSplitOptions.None).Length - 1)
         Assert.True(fm.fmResult)
         Dim m As New StructBazaSQL_NonCOM
         fm.UstawSQLDaneBaza(m)

@@ -111,7 +111,8 @@ Public Class WtyczkaIWersjaTests
     ''' <summary>
     ''' Job 14: Subiekt GT tworzy wtyczkę po ProgId i woła Wykonaj – ZamowieniaGT.exe startuje bez okien bazy
     ''' i logowania (sesja operatora hosta w pd_Sesja). Ten sam start w podprocesie testu: ComRun, operator
-    ''' i magazyn hosta (także magazyn docelowy), żadne okno bazy ani logowania.
+    ''' hosta, magazyn podany przez Sferę (1) zamiast magazynu hosta (3), także jako docelowy, żadne okno bazy
+    ''' ani logowania; operator hosta spoza bazy – komunikat i koniec programu.
     ''' </summary>
     <Fact>
     Public Sub StartZSubiektaJakoWtyczka()
@@ -131,18 +132,30 @@ Public Class WtyczkaIWersjaTests
         End Try
 
         Dim w As String = Srodowisko.Podproces("WtyczkaIWersjaTests.StartZSubiekta").Value
-        Assert.Contains("ComRun=True operator=2 magazyn=3 docelowy=3", w)
+        Assert.Contains("ComRun=True operator=2 magazyn=1 docelowy=1", w)
         Assert.DoesNotContain("OKNO", w)
+
+        w = Srodowisko.Podproces("WtyczkaIWersjaTests.StartZNieznanymOperatorem").Value
+        Assert.Contains("Nie znaleziono aktywnego operatora Subiekta GT o identyfikatorze 9", w)
+        Assert.DoesNotContain("ComRun=", w)
     End Sub
 
-    ''' <summary>Podproces: start z danymi hosta w zmiennych środowiska, jak ustawia je wtyczka.</summary>
+    ''' <summary>Podprocesy: start z danymi hosta w zmiennych środowiska, jak ustawia je wtyczka.</summary>
     Public Sub StartZSubiekta()
+        StartZDanymiHosta(ProgramTestowy.Operator2)
+    End Sub
+
+    Public Sub StartZNieznanymOperatorem()
+        StartZDanymiHosta(9)
+    End Sub
+
+    Private Sub StartZDanymiHosta(operatorId As Integer)
         Environment.SetEnvironmentVariable(ZestawienieZamowieniaGT.ZmiennaSerwer, Srodowisko.Serwer)
         Environment.SetEnvironmentVariable(ZestawienieZamowieniaGT.ZmiennaBaza, Srodowisko.Baza)
         Environment.SetEnvironmentVariable(ZestawienieZamowieniaGT.ZmiennaWinAuth, "0")
         Environment.SetEnvironmentVariable(ZestawienieZamowieniaGT.ZmiennaLogin, Srodowisko.Login)
         Environment.SetEnvironmentVariable(ZestawienieZamowieniaGT.ZmiennaHaslo, Srodowisko.Haslo)
-        Environment.SetEnvironmentVariable(ZestawienieZamowieniaGT.ZmiennaOperator, ProgramTestowy.Operator2.ToString)
+        Environment.SetEnvironmentVariable(ZestawienieZamowieniaGT.ZmiennaOperator, operatorId.ToString)
         Environment.SetEnvironmentVariable(ZestawienieZamowieniaGT.ZmiennaMagazyn, "3")
         Okna.Gdy(Function(o) TypeOf o Is fm_konfiguracja_bazy OrElse TypeOf o Is GT_Login,
             Sub(o)

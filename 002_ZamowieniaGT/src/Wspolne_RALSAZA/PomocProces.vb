@@ -11,7 +11,7 @@ Namespace Global.Wspolne_RALSAZA
         End Sub
 
         ''' <summary>
-        ''' Tekst błędu: opis (z ": " gdy nie kończy się spacją ani dwukropkiem), komunikat wyjątku, z WyjatkiWewnetrzne komunikaty wyjątków wewnętrznych,
+        ''' Tekst błędu: opis (z ": " gdy nie kończy się spacją ani dwukropkiem), komunikat wyjątku, z WyjatkiWewnetrzne komunikaty wyjątków wewnętrznych (każda linia raz),
         ''' bez BezStosu stos wywołań; z Conn/Baza serwer i baza.
         ''' </summary>
         Public Function blad_opis(ByVal Opis As String, ByVal ex As Exception, Optional ByVal Conn As SqlConnection = Nothing, Optional ByVal Baza As String = Nothing,
@@ -19,14 +19,16 @@ Namespace Global.Wspolne_RALSAZA
             Dim s As String = If(Opis, "")
             If ex IsNot Nothing Then
                 If s <> "" AndAlso Not Char.IsWhiteSpace(s.Last()) AndAlso s.Last() <> ":"c Then s &= ": "
-                s &= ex.Message
-                Dim w As Exception = ex.InnerException
-                Dim ost As String = ex.Message
-                While WyjatkiWewnetrzne AndAlso w IsNot Nothing
-                    If w.Message <> ost Then s &= NewLine(1) & w.Message
-                    ost = w.Message
-                    w = w.InnerException
+                ' Każda linia komunikatu raz: SqlException powtarza tekst swoich błędów, a wyjątek wewnętrzny bywa już w komunikacie.
+                Dim linie As New List(Of String)
+                Dim w As Exception = ex
+                While w IsNot Nothing
+                    For Each l As String In w.Message.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                        If Not linie.Contains(l) Then linie.Add(l)
+                    Next
+                    w = If(WyjatkiWewnetrzne, w.InnerException, Nothing)
                 End While
+                s &= String.Join(NewLine(1), linie)
                 If Not BezStosu AndAlso ex.StackTrace IsNot Nothing Then s &= NewLine(1) & ex.StackTrace
             End If
             If Conn IsNot Nothing OrElse Not String.IsNullOrEmpty(Baza) Then
