@@ -713,10 +713,19 @@ Public Class SuDokument
         If Not IsDBNull(t.Rows(0)(2)) Then PlatnoscKredytTermin = CDate(DataWystawienia).AddDays(t.Rows(0)(2))
     End Sub
 
-    ''' <summary>Sumy z pozycji; KwotaDoZaplaty = brutto, reszta ponad inne formy płatności idzie do gotówki.</summary>
+    ''' <summary>
+    ''' Sumy z pozycji; KwotaDoZaplaty = brutto. Płatności sumują się do brutto: forma bezgotówkowa, która się
+    ''' już nie mieści, jest obcinana do reszty, a gotówka bierze to, co zostaje.
+    ''' </summary>
     Public Sub Przelicz()
         Sumy()
-        If Not Magazynowy Then H("dok_KwGotowka") = Math.Max(0, D("dok_WartBrutto") - D("dok_KwKarta") - D("dok_KwDoZaplaty") - D("dok_KwKredyt") - D("dok_KwPrzelew"))
+        If Magazynowy Then Return
+        Dim reszta As Decimal = D("dok_WartBrutto")
+        For Each kol In {"dok_KwKarta", "dok_KwDoZaplaty", "dok_KwKredyt", "dok_KwPrzelew"}
+            If D(kol) > reszta Then H(kol) = Math.Max(0, reszta)
+            reszta -= D(kol)
+        Next
+        H("dok_KwGotowka") = Math.Max(0, reszta)
     End Sub
     Private Sub Sumy()
         Dim s(2) As Decimal

@@ -7,13 +7,15 @@ Public Class WtyczkaIWersjaTests
 
     ''' <summary>
     ''' Job 5: F3 pokazuje dokument tylko do odczytu (okno Sfery bez Zapisz); "Popraw dokument" otwiera go
-    ''' do edycji – zmieniona ilość zapisana w bazie, lista przeładowana z nową wartością.
+    ''' do edycji – zmieniona ilość zapisana w bazie, lista przeładowana z nową wartością; płatności (karta
+    ''' 1/4, raty 3/4) po obniżeniu wartości o połowę sumują się do brutto: karta zostaje, raty obcięte.
     ''' </summary>
     <Fact>
     Public Sub PokazIPoprawDokument()
         Dim f As Form1 = ProgramTestowy.Uruchomiony()
         Dim id As Integer = DaneTestowe.NowyDokument(f, f.OSF.DokManager().DodajZK(), 1, {1, 2})
         Dim brutto As Decimal = CDec(Srodowisko.Wartosc("SELECT dok_WartBrutto FROM dok__Dokument WHERE dok_Id=@p0", id))
+        Srodowisko.Wykonaj("UPDATE dok__Dokument SET dok_KwGotowka=0, dok_KwKarta=@p0, dok_KwKredyt=@p1 WHERE dok_Id=@p2", brutto / 4, brutto * 3 / 4, id)
         f.ReloadZamowienia(False, False)
         Dim wiersz = Function() f.DGVdane.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("dok_id").Value) = id)
         f.DGVdane.ClearSelection()
@@ -35,13 +37,15 @@ Public Class WtyczkaIWersjaTests
                 Dim s = Okna.Kontrolki(o).OfType(Of DataGridView).First()
                 s.CurrentCell = s.Rows(0).Cells("Ilosc")
                 s.BeginEdit(True)
-                s.EditingControl.Text = "3"
+                s.EditingControl.Text = "1"
                 Okna.Kliknij(o, "Zapisz")
             End Sub)
         f.MnuPoprawDok.PerformClick()
-        Assert.Equal(3D, CDec(Srodowisko.Wartosc("SELECT ob_Ilosc FROM dok_Pozycja WHERE ob_DokHanId=@p0", id)))
+        Assert.Equal(1D, CDec(Srodowisko.Wartosc("SELECT ob_Ilosc FROM dok_Pozycja WHERE ob_DokHanId=@p0", id)))
         Dim nowe As Decimal = CDec(Srodowisko.Wartosc("SELECT dok_WartBrutto FROM dok__Dokument WHERE dok_Id=@p0", id))
-        Assert.Equal(brutto * 3 / 2, nowe)
+        Assert.Equal(brutto / 2, nowe)
+        Dim kwota = Function(k As String) CDec(Srodowisko.Wartosc("SELECT " & k & " FROM dok__Dokument WHERE dok_Id=@p0", id))
+        Assert.Equal({brutto / 4, brutto / 4, 0D}, {kwota("dok_KwKarta"), kwota("dok_KwKredyt"), kwota("dok_KwGotowka")})
         Assert.Equal(nowe, CDec(wiersz().Cells("dok_WartBrutto").Value))
     End Sub
 
