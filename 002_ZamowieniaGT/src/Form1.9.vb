@@ -516,9 +516,9 @@ Partial Public Class Form1
                 fmLogRes.PgStart(True, True, Me, False, True)
                 fmLogRes.f("Tworzę dokumenty: " & cd.Mnemonik & " Na magazynie: " & cmbM_MagDst.WybranaNazwa & NewLine(1) & NewLine(1))
 
-                ' Errors are caught per row and logged, and the loop goes on with the next
-                ' document. If the failure comes before the number is read, the message shows
-                ' an empty number.
+                ' Errors are caught per row and logged; the loop goes on with the next document
+                ' unless "Przerwij realizację po wystąpieniu błędu" (cd.WBladPrzerwij) ends it. If
+                ' the failure comes before the number is read, the message shows an empty number.
                 For Each dgvr As DataGridViewRow In DGVdane.Rows
                     Dim txt As String
                     Dim DokSrcNrPelny As String = ""
@@ -540,6 +540,7 @@ Partial Public Class Form1
                             txt = PrzerobDokument(cv, cd, genMM, MMmag, MagDst, DokSrcId, z, UwagiDodaj)
 
                             fmLogRes.f(txt & NewLine(1))
+                            If z AndAlso cd.WBladPrzerwij Then fmLogRes.f(NewLine(1) & " !!! PRZERWANO" & NewLine(1)) : wybrano = False : Exit For
 
                         End If
 

@@ -189,19 +189,26 @@ Public Class RealizacjaSeryjnaTests
 
     ''' <summary>
     ''' Form1.10: kontrahent z pola własnego ZK (pwd_Kontrahent01), odbiorca z dokumentu źródłowego, cesja płatności
-    ''' na odbiorcę; ZK bez pola własnego – błąd w oknie wyniku i brak FS, seria idzie dalej.
+    ''' na odbiorcę; ZK bez pola własnego (pierwsze na liście) – błąd w oknie wyniku i brak FS: z "Przerwij realizację
+    ''' po wystąpieniu błędu" seria kończy się na nim, bez tej opcji idzie dalej.
     ''' </summary>
     <Fact>
     Public Sub KontrahentZPolaWlasnegoICesja()
         Dim f = ProgramTestowy.Uruchomiony()
         Dim dok = f.OSF.DokManager().DodajZK()
         dok.OdbiorcaId = 2
-        Dim a = DaneTestowe.NowyDokument(f, dok, 1, {1, 1}), b = NoweZK(f, 1, {1, 1})
+        Dim b = NoweZK(f, 1, {1, 1}), a = DaneTestowe.NowyDokument(f, dok, 1, {1, 1})
         Srodowisko.Wykonaj("INSERT INTO pw_Dane (pwd_TypObiektu, pwd_IdObiektu, pwd_Kontrahent01) VALUES (-8, @p0, 3)", a)
-        Dim log = Realizuj(f, NaFS, Sub(d)
-                                      d.cmbM_KhWybor.WybierzOpcjeID(4) : d.cmbM_KhPole.WybierzOpcjeID(1)
-                                      d.ch_Cesja.Checked = True
-                                  End Sub, b, a)
+        Dim log As String = ""
+        For Each przerwij In {True, False}
+            log = Realizuj(f, NaFS, Sub(d)
+                                        d.cmbM_KhWybor.WybierzOpcjeID(4) : d.cmbM_KhPole.WybierzOpcjeID(1)
+                                        d.ch_Cesja.Checked = True
+                                        d.ch_PrzerwijBlad.Checked = przerwij
+                                    End Sub, b, a)
+            Assert.Equal(przerwij, log.Contains("PRZERWANO"))
+            Assert.Equal(If(przerwij, 0, 1), Liczba("SELECT COUNT(*) FROM dok__Dokument WHERE dok_Typ=2 AND dok_DoDokId=" & a))
+        Next
         Dim fs = Wiersz("SELECT dok_PlatnikId, dok_OdbiorcaId, dok_CesjaPlatnosci FROM dok__Dokument WHERE dok_Typ=2 AND dok_DoDokId=" & a)
         Assert.Equal({3, 2}, {CInt(fs(0)), CInt(fs(1))})
         Assert.True(CBool(fs(2)))

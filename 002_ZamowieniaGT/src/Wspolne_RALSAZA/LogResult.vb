@@ -11,6 +11,10 @@ Namespace Global.Wspolne_RALSAZA
         Private WithEvents bt_Przerwij As New Button With {.Text = "Przerwij", .Dock = DockStyle.Bottom, .Height = 30}
         Private LPrzerwij, LZamykanie As Boolean
         Private LWlasciciel As Form
+        ' Okno z właścicielem jest na Windows zawsze nad nim; pod Mono bez menedżera okien właściciel podniesiony
+        ' (MeTopMost) albo okno pokazane ponownie zostaje nad nim, więc zegar podnosi okno, gdy poza nim i
+        ' właścicielem nie ma innych widocznych okien programu (okna dokumentu Sfery, komunikaty).
+        Private WithEvents tm_NadWlascicielem As New Timer With {.Interval = 250}
 
         Public Sub New()
             Text = "Wynik operacji"
@@ -39,6 +43,8 @@ Namespace Global.Wspolne_RALSAZA
             If LWlasciciel IsNot Nothing Then LWlasciciel.Enabled = False
             If Pokaz Then
                 If Wlasciciel IsNot Nothing Then Show(Wlasciciel) Else Show()
+                BringToFront()
+                tm_NadWlascicielem.Enabled = Wlasciciel IsNot Nothing
             End If
             Application.DoEvents()
         End Sub
@@ -66,7 +72,12 @@ Namespace Global.Wspolne_RALSAZA
         Public Sub PgStop()
             If LWlasciciel IsNot Nothing Then LWlasciciel.Enabled = True
             LWlasciciel = Nothing
+            tm_NadWlascicielem.Enabled = False
             Hide()
+        End Sub
+
+        Private Sub tm_NadWlascicielem_Tick(sender As Object, e As EventArgs) Handles tm_NadWlascicielem.Tick
+            If Visible AndAlso Application.OpenForms.Cast(Of Form).All(Function(o) o Is Me OrElse o Is Owner OrElse Not o.Visible) Then BringToFront()
         End Sub
 
         Private Sub bt_Przerwij_Click(sender As Object, e As EventArgs) Handles bt_Przerwij.Click
