@@ -53,10 +53,15 @@ Public Class DataGridPrinter
 
     Private Sub Dok_PrintPage(sender As Object, e As PrintPageEventArgs) Handles Dok.PrintPage
         Dim g As Graphics = e.Graphics
+        ' Mono na stronie drukarki (nie w podglądzie) stawia tekst w jednostkach Display tak, jakby były punktami,
+        ' poza prostokątem, który go obcina: strona w punktach przeskalowana do setnych części cala, jak linie.
+        Dim monoDrukarka As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing AndAlso Not Dok.PrintController.IsPreview
+        If monoDrukarka Then g.PageUnit = GraphicsUnit.Point : g.ScaleTransform(0.72F, 0.72F)
+        Dim Wysokosc = Function(ft As Font) If(monoDrukarka, ft.GetHeight(100.0F), ft.GetHeight(g))
         Dim m As Rectangle = e.MarginBounds
         Dim f As Font = Grid.Font
         Dim fb As New Font(f, FontStyle.Bold)
-        Dim h As Single = f.GetHeight(g) + 4
+        Dim h As Single = Wysokosc(f) + 4
         Dim y As Single = m.Top
         Dim szer As Single = Kolumny.Sum(Function(c) c.Width)
         Dim skala As Single = If(szer > m.Width, m.Width / szer, 1)
@@ -66,7 +71,7 @@ Public Class DataGridPrinter
         If iWiersz = 0 AndAlso Title <> "" Then
             Dim ft As Font = If(TitleFont, fb)
             Using b As New SolidBrush(TitleForeColor)
-                g.DrawString(Title, ft, b, New RectangleF(m.Left, y, m.Width, ft.GetHeight(g) * 2), New StringFormat With {.Alignment = StringAlignment.Center})
+                g.DrawString(Title, ft, b, New RectangleF(m.Left, y, m.Width, Wysokosc(ft) * 2), New StringFormat With {.Alignment = StringAlignment.Center})
             End Using
             y += g.MeasureString(Title, ft, m.Width).Height + 8
         End If

@@ -81,6 +81,15 @@ Public Class ListaTests
         Next
     End Sub
 
+    ''' <summary>Kliknięcie myszą w pole wyboru kolumny Zaznacz wiersza, zdarzeniami okna: wciśnięcie, klik, puszczenie.</summary>
+    Private Shared Sub KliknijZaznacz(f As Form1, id As Integer)
+        Dim r = f.DGVdane.GetCellDisplayRectangle(0, Wiersz(f, id).Index, False)
+        Dim m As New MouseEventArgs(MouseButtons.Left, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)
+        For Each zdarzenie In {"OnMouseDown", "OnMouseClick", "OnMouseUp"}
+            Wywolaj(f.DGVdane, zdarzenie, m)
+        Next
+    End Sub
+
     Private Shared Function Kolumny(f As Form1) As String
         Return String.Join(",", f.DGVdane.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).Select(Function(c) c.Name))
     End Function
@@ -336,7 +345,8 @@ Public Class ListaTests
 
     ''' <summary>
     ''' Job 4: zaznaczanie, odznaczanie i odwracanie wybranych wierszy (menu linku Zaznacz, menu podręczne,
-    ''' Spacja, podwójne kliknięcie) i wszystkich – tylko tych, które przepuszcza filtr F8.
+    ''' Spacja, podwójne kliknięcie, kliknięcie w kolumnie Zaznacz – każde odwraca raz, także po przejściu do
+    ''' innego wiersza) i wszystkich – tylko tych, które przepuszcza filtr F8.
     ''' </summary>
     <Fact>
     Public Sub ZaznaczanieWybranychIWszystkich()
@@ -359,6 +369,16 @@ Public Class ListaTests
             Assert.Equal("1,4", Demo(f, True))
             Wybierz(f, 4, 6)
             f.OdwróćWybraneToolStripMenuItem1.PerformClick()
+            Assert.Equal("1,6", Demo(f, True))
+            KliknijZaznacz(f, 2)
+            Assert.Equal("1,2,6", Demo(f, True))
+            KliknijZaznacz(f, 2)
+            Assert.Equal("1,6", Demo(f, True))
+            KliknijZaznacz(f, 3)
+            KliknijZaznacz(f, 2)
+            Assert.Equal("1,2,3,6", Demo(f, True))
+            KliknijZaznacz(f, 3)
+            KliknijZaznacz(f, 2)
             Assert.Equal("1,6", Demo(f, True))
             f.ZaznaczWszystkieToolStripMenuItem.PerformClick()
             Assert.Equal("1,2,3,4,6,7", Demo(f, True))
