@@ -221,7 +221,7 @@ Partial Public Class Form1
 
                             Dim UstPow As InsERT.UstawieniaWydrukuPowiazanego
                             UstPow = New InsERT.UstawieniaWydrukuPowiazanego
-                            If DokParDst.WDrukarka.Length > 0 Then UstPow.Drukarka = DokParDst.WDrukarka
+                            If Not String.IsNullOrEmpty(DokParDst.WDrukarka) Then UstPow.Drukarka = DokParDst.WDrukarka
                             UstPow.Drukuj = Not DokParDst.WNieDrukujPowiazanych
                             UstawWyd(InsERT.WydrkuPowiazanyTypEnum.gtaWydrukPowiazanyTypWZ) = UstPow
                             UstawWyd(InsERT.WydrkuPowiazanyTypEnum.gtaWydrukPowiazanyTypPZ) = UstPow

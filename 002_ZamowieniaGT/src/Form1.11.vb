@@ -279,12 +279,11 @@ Partial Public Class Form1
                             ' % z zamówienia
                             If Not IsDBNull(oDokSrc.PlatnoscGotowkaKwota) AndAlso oDokSrc.PlatnoscGotowkaKwota > 0 Then tmpPlatProc = oDokSrc.PlatnoscGotowkaKwota / oDokSrc.KwotaDoZaplaty * 100
                             If Not IsDBNull(oDokSrc.PlatnoscPrzelewKwota) AndAlso oDokSrc.PlatnoscPrzelewKwota > 0 AndAlso DokParDst.JestPrzelew Then tmpPlatProcPrzelew = oDokSrc.PlatnoscPrzelewKwota / oDokSrc.KwotaDoZaplaty * 100
-                            ' Both the deferred (termin) share and the instalment (raty) share are
-                            ' taken from the source PlatnoscKredytKwota. They differ only in which
-                            ' destination flag and which source field must be present.
+                            ' The deferred (termin) share comes from PlatnoscKredytKwota and the
+                            ' instalment (raty) share from PlatnoscRatyKwota.
                             If Not IsDBNull(oDokSrc.PlatnoscKredytKwota) AndAlso oDokSrc.PlatnoscKredytKwota > 0 AndAlso DokParDst.JestTermin AndAlso Not IsDBNull(oDokSrc.PlatnoscKredytTermin) Then tmpPlatProcTermin = oDokSrc.PlatnoscKredytKwota / oDokSrc.KwotaDoZaplaty * 100
                             If Not IsDBNull(oDokSrc.PlatnoscKartaKwota) AndAlso oDokSrc.PlatnoscKartaKwota > 0 AndAlso DokParDst.JestKarta AndAlso Not IsDBNull(oDokSrc.PlatnoscKartaId) Then tmpPlatProcKarta = oDokSrc.PlatnoscKartaKwota / oDokSrc.KwotaDoZaplaty * 100
-                            If Not IsDBNull(oDokSrc.PlatnoscKredytKwota) AndAlso oDokSrc.PlatnoscKredytKwota > 0 AndAlso DokParDst.JestKredyt AndAlso Not IsDBNull(oDokSrc.PlatnoscKredytId) Then tmpPlatProcKredyt = oDokSrc.PlatnoscKredytKwota / oDokSrc.KwotaDoZaplaty * 100
+                            If Not IsDBNull(oDokSrc.PlatnoscRatyKwota) AndAlso oDokSrc.PlatnoscRatyKwota > 0 AndAlso DokParDst.JestKredyt AndAlso Not IsDBNull(oDokSrc.PlatnoscRatyId) Then tmpPlatProcKredyt = oDokSrc.PlatnoscRatyKwota / oDokSrc.KwotaDoZaplaty * 100
 
                             ' Whatever percentage is left below 100 goes to cash. Example: a 20 %
                             ' card share on a destination without cards becomes 20 % more cash. A
@@ -418,7 +417,7 @@ Partial Public Class Form1
                 ' withdraws the document, but types 9, 13, 12 and MM are postponed instead. 3
                 ' postpones it. Other values keep the status and save anyway.
                 If oDokDst.Typ = 2 OrElse oDokDst.Typ = 4 OrElse oDokDst.Typ = 21 OrElse
-                   oDokDst.Typ = 9 OrElse oDokDst.Typ = 21 OrElse oDokDst.Typ = 11 OrElse
+                   oDokDst.Typ = 9 OrElse oDokDst.Typ = 12 OrElse oDokDst.Typ = 11 OrElse
                    oDokDst.Typ = 13 OrElse oDokDst.Typ = 62 Then
 
                     Try

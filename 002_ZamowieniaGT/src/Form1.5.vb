@@ -111,7 +111,7 @@ Partial Public Class Form1
 
         'Sprawdzenie. czy zaznaczono zam-ia
         For i = 0 To DGVdane.Rows.Count - 1
-            If CBool(DGVdane.Rows(i).Cells("wybrany").Value) Then
+            If Not IsDBNull(DGVdane.Rows(i).Cells("wybrany").Value) AndAlso CBool(DGVdane.Rows(i).Cells("wybrany").Value) Then
                 bIstniejePA = True
                 Exit For
             End If
@@ -126,7 +126,7 @@ Partial Public Class Form1
         bIstniejePA = False
 
         For i = 0 To DGVdane.Rows.Count - 1
-            If CBool(DGVdane.Rows(i).Cells("wybrany").Value) Then
+            If Not IsDBNull(DGVdane.Rows(i).Cells("wybrany").Value) AndAlso CBool(DGVdane.Rows(i).Cells("wybrany").Value) Then
                 oWiersz = DGVdane.Rows(i)
                 If Not String.IsNullOrEmpty(sDok2Zam) Then sDok2Zam &= ", "
                 If TypFiskalny Then
@@ -411,7 +411,8 @@ Partial Public Class Form1
 
                     oDok.MagazynOdbiorczyId = MagId
 
-                    If Not ZrealizujDokumentLaczac(oDok, bFLgr, sNrDok2Zam, UwagiDok, True, -1, val, sUwagi1, sOpisDok, -1, -1, -1, -1, False) Then Exit Sub
+                    ' A failed or cancelled MM is closed and the warehouse restored before leaving.
+                    If Not ZrealizujDokumentLaczac(oDok, bFLgr, sNrDok2Zam, UwagiDok, True, -1, val, sUwagi1, sOpisDok, -1, -1, -1, -1, False) Then oDok.Zamknij() : OSF.UstawMagazyn(actMag) : Exit Sub
 
                     ' The MM counts as saved only with an id, a positive number and a full number.
                     ' Otherwise the whole run stops before the target document is created.
@@ -421,17 +422,19 @@ Partial Public Class Form1
                         oDok.Zamknij()
                     Else
                         oDok.Zamknij()
+                        OSF.UstawMagazyn(actMag)
                         Exit Sub
                     End If
                 Catch ex As Exception
                     blad("Błąd realizacjiu wstępnego dokumentu MM", ex, Nothing, Nothing)
+                    OSF.UstawMagazyn(actMag)
                     Exit Sub
                 End Try
             End If
 
-            ' The target document is created in MagId. The warehouse is restored to actMag at the
-            ' end.
-            If actMag <> MagId Then
+            ' The target document is created in MagId, also after the MM switched to the source
+            ' warehouse. The warehouse is restored to actMag at the end.
+            If OSF.MagazynId() <> MagId Then
                 If Not OSF.UstawMagazyn(MagId) Then
                     blad("Błąd zmiany magazynu dla dokumentu docelowego", Nothing, Nothing, Nothing)
                     Exit Sub
@@ -620,11 +623,18 @@ Partial Public Class Form1
 
             Catch ex As Exception
                 blad("Błąd przetwarzania dokumentów", ex, Nothing, Nothing)
+                If oDok IsNot Nothing Then
+                    Try
+                        oDok.Zamknij()
+                    Catch ex1 As Exception
+                    End Try
+                End If
             End Try
             oDokZam = Nothing
 
-            ' An MM issued earlier is not removed when the main document is not saved.
-            If NumerID < 0 And IDNrDocZR > 0 Then blad("Anulowano zapis dokumentu głównego." & Environment.NewLine & Environment.NewLine & "UWAGA ! Wystawiono wcześniej dokument MM. Pomimo anulowania zapisu dokumentu głównego dokument MM pozostanie !!!", Nothing, Nothing, Nothing)
+            ' An MM issued earlier is not removed when the main document is not saved (NumerID -1,
+            ' or still 0 after an error).
+            If NumerID <= 0 And IDNrDocZR > 0 Then blad("Anulowano zapis dokumentu głównego." & Environment.NewLine & Environment.NewLine & "UWAGA ! Wystawiono wcześniej dokument MM. Pomimo anulowania zapisu dokumentu głównego dokument MM pozostanie !!!", Nothing, Nothing, Nothing)
 
             ' Sources are marked only for order sources and only when the target document was
             ' saved. The reservation is released in its own save before the fulfilled status is
@@ -698,14 +708,14 @@ Partial Public Class Form1
                         ' fall into one group. Only lines without ob_TowId keep their text.
                         sZapytanie &= "(SELECT ob_TowId, Sum (ob_Ilosc) as ob_ilosc, ob_Jm, avg (ob_CenaNetto) as ob_Cena, avg (ob_Rabat) as ob_Rabat, ob_VatId, CASE WHEN ob_TowId is NULL THEN ob_Opis ELSE '' END as ob_Opis, ob_TowRodzaj FROM dbo.dok_Pozycja INNER JOIN dok__dokument ON ob_DokHanId=dok_Id WHERE ob_DokHanId IN (" & sDok2Zam & ") "
                         sZapytanie &= "GROUP BY ob_TowId, ob_Jm, ob_Opis, ob_CenaNetto, ob_Rabat, ob_VatId, ob_TowRodzaj "
-                        sZapytanie &= "UNION SELECT ob_TowId, -1*Sum (ob_Ilosc) as ob_ilosc, ob_Jm, avg (ob_CenaNetto) as ob_Cena, avg (ob_Rabat) as ob_Rabat, ob_VatId, CASE WHEN ob_TowId is NULL THEN ob_Opis ELSE '' END as ob_Opis, ob_TowRodzaj FROM dbo.dok_Pozycja INNER JOIN dok__dokument ON " & GenNrRoz & "=dok_Id WHERE " & GenNrRoz & " IN (" & NumerID.ToString & ") "
+                        sZapytanie &= "UNION ALL SELECT ob_TowId, -1*Sum (ob_Ilosc) as ob_ilosc, ob_Jm, avg (ob_CenaNetto) as ob_Cena, avg (ob_Rabat) as ob_Rabat, ob_VatId, CASE WHEN ob_TowId is NULL THEN ob_Opis ELSE '' END as ob_Opis, ob_TowRodzaj FROM dbo.dok_Pozycja INNER JOIN dok__dokument ON " & GenNrRoz & "=dok_Id WHERE " & GenNrRoz & " IN (" & NumerID.ToString & ") "
                         sZapytanie &= "GROUP BY ob_TowId, ob_Jm, ob_Opis, ob_CenaNetto, ob_Rabat, ob_VatId, ob_TowRodzaj) as zam GROUP BY ob_TowId, ob_Jm, ob_Opis, ob_VatId, ob_TowRodzaj HAVING SUM (ob_ilosc)>0"
 
                     Case Else
                         sZapytanie = "SELECT ob_TowId, SUM (ob_Ilosc) as ob_Ilosc, ob_Jm, avg (ob_Cena) as ob_Cena, avg (ob_Rabat) as ob_Rabat, max (ob_VatId) as ob_VatId, ob_Opis, ob_TowRodzaj FROM "
                         sZapytanie &= "(SELECT ob_TowId, Sum (ob_Ilosc) as ob_ilosc, ob_Jm, avg (ob_CenaWaluta) as ob_Cena, avg (ob_Rabat) as ob_Rabat, ob_VatId, CASE WHEN ob_TowId is NULL THEN ob_Opis ELSE '' END as ob_Opis, ob_TowRodzaj FROM dbo.dok_Pozycja INNER JOIN dok__dokument ON ob_DokHanId=dok_Id WHERE ob_DokHanId IN (" & sDok2Zam & ") "
                         sZapytanie &= "GROUP BY ob_TowId, ob_Jm, ob_Opis, ob_CenaNetto, ob_Rabat, ob_VatId, ob_TowRodzaj "
-                        sZapytanie &= "UNION SELECT ob_TowId, -1*Sum (ob_Ilosc) as ob_ilosc, ob_Jm, avg (ob_CenaWaluta) as ob_Cena, avg (ob_Rabat) as ob_Rabat, ob_VatId, CASE WHEN ob_TowId is NULL THEN ob_Opis ELSE '' END as ob_Opis, ob_TowRodzaj FROM dbo.dok_Pozycja INNER JOIN dok__dokument ON " & GenNrRoz & "=dok_Id WHERE " & GenNrRoz & " IN (" & NumerID.ToString & ") "
+                        sZapytanie &= "UNION ALL SELECT ob_TowId, -1*Sum (ob_Ilosc) as ob_ilosc, ob_Jm, avg (ob_CenaWaluta) as ob_Cena, avg (ob_Rabat) as ob_Rabat, ob_VatId, CASE WHEN ob_TowId is NULL THEN ob_Opis ELSE '' END as ob_Opis, ob_TowRodzaj FROM dbo.dok_Pozycja INNER JOIN dok__dokument ON " & GenNrRoz & "=dok_Id WHERE " & GenNrRoz & " IN (" & NumerID.ToString & ") "
                         sZapytanie &= "GROUP BY ob_TowId, ob_Jm, ob_Opis, ob_CenaNetto, ob_Rabat, ob_VatId, ob_TowRodzaj) as zam GROUP BY ob_TowId, ob_Jm, ob_Opis, ob_VatId, ob_TowRodzaj HAVING SUM (ob_ilosc)>0"
                 End Select
 
@@ -733,8 +743,8 @@ Partial Public Class Form1
                                 OSF.UstawMagazyn(actMag)
                             End If
 
-                            ' With VBool8 the loop runs once per source document, newest first by
-                            ' date, number and id.
+                            ' With VBool8 one difference order is made for the whole remainder, with
+                            ' the number and date of the newest source order (by date, number and id).
                             If konf.VBool8 AndAlso sql_Select(Myconn.SqlConn, True, bZamNowy, "SELECT * from dbo.dok__dokument WHERE dok_id IN (" & sDok2Zam & ") ORDER BY dok_DataWyst DESC, dok_Nr DESC, dok_Id DESC", "Błąd odczytu zamówień do różnicowych", Nothing, 1500, Nothing) Then
 
                                 For i = 0 To bZamNowy.Rows.Count - 1
@@ -863,16 +873,16 @@ Partial Public Class Form1
                                         oDok.Zapisz()
                                     End If
 
-                                    ' NumerID now holds the difference order id. It still gates
-                                    ' source flagging and the grid reload below.
+                                    ' A saved difference order replaces NumerID. Unsaved, NumerID keeps
+                                    ' the main document, which still gates source flagging and the
+                                    ' grid reload below.
                                     If Not IsDBNull(oDok.Identyfikator) Then
                                         NumerID = oDok.Identyfikator
                                         sNrFlag &= " Zamówienie róznicowe: " + oDok.NumerPelny
-                                    Else
-                                        NumerID = -1
                                     End If
 
                                     oDok.Zamknij()
+                                    Exit For
                                 Next
                             Else
                                 If cmbM_rodzaj_src.WybraneId = 1 Then
@@ -951,8 +961,6 @@ Partial Public Class Form1
                                 If Not IsDBNull(oDok.Identyfikator) Then
                                     NumerID = oDok.Identyfikator
                                     sNrFlag &= " Zamówienie róznicowe: " + oDok.NumerPelny
-                                Else
-                                    NumerID = -1
                                 End If
 
                                 oDok.Zamknij()

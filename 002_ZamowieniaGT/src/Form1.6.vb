@@ -127,12 +127,21 @@ Partial Public Class Form1
         pokaz_dokument(True)
     End Sub
 
+    ' An error of the document window is shown on the UI thread; WatekTrwa is cleared either way.
     Private Sub wyswietl_dok()
-        oDok.Wyswietl(oDokReadOnly)
+        Try
+            oDok.Wyswietl(oDokReadOnly)
+        Catch ex As Exception
+            BeginInvoke(Sub() blad("Błąd wyświetlenia dokumentu", ex, Nothing, Nothing))
+        End Try
         WatekTrwa = False
     End Sub
     Private Sub wyswietl_oDokDst()
-        oDokDst.Wyswietl(oDokReadOnly)
+        Try
+            oDokDst.Wyswietl(oDokReadOnly)
+        Catch ex As Exception
+            BeginInvoke(Sub() blad("Błąd wyświetlenia dokumentu", ex, Nothing, Nothing))
+        End Try
         WatekTrwa = False
     End Sub
 

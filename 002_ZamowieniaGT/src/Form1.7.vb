@@ -89,8 +89,8 @@ Partial Public Class Form1
                     Case 1
                         If Myconn.GTWersja < 0 Then s = s & " AND V.statusreal IN (0,5)"
                         ' Option 1 filters on statusreal 5 from GTWersja 2700 upward and on 0
-                        ' below it.
-                        If Myconn.GTWersja >= 2700 Then s = s & " AND V.statusreal=5" Else s = s & " AND V.statusreal=0"
+                        ' from 0 to below it.
+                        If Myconn.GTWersja >= 2700 Then s = s & " AND V.statusreal=5" Else If Myconn.GTWersja >= 0 Then s = s & " AND V.statusreal=0"
                     Case 2
                         s = s & " AND V.statusreal IN (1,3)"
                     Case 3

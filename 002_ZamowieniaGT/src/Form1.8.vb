@@ -139,7 +139,7 @@ Partial Public Class Form1
         Me.DGVdane.Focus()
     End Sub
     Private Sub left_filtr_on()
-        If Me.Panel_F8.Visible And bt_left_filtr_ok.ImageIndex = 15 Then
+        If Me.Panel_F8.Visible And bt_left_filtr_ok.ImageIndex = 2 Then
             Me.left_filtr_f8 = ""
             Me.Panel_F8.Visible = False
             ustaw_filtr()
@@ -346,7 +346,7 @@ Partial Public Class Form1
             ' In this branch both dimensions are at most the targets, so the form ends up exactly
             ' sx by sy.
             Me.Size = New Size(If(Me.Size.Width < sx, sx, Me.Size.Width), If(Me.Size.Height < sy, sy, Me.Size.Height))
-            Me.Location = New Point(Int((wa.Width - Me.Size.Width) / 2), Int((wa.Height - Me.Size.Height) / 2))
+            Me.Location = New Point(wa.X + Int((wa.Width - Me.Size.Width) / 2), wa.Y + Int((wa.Height - Me.Size.Height) / 2))
         End If
 
         ' This lets the resized form paint before the blocking Sfera start.

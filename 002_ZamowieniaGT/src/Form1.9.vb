@@ -128,7 +128,7 @@ Partial Public Class Form1
                     konf.VInt5 = 0
                     konf.VInt6 = 1
                     If Not konf.WriteConfig(Nothing, Nothing) Then
-                        OSF.ZamknijSfera(True)
+                        ZamknijSQL(Myconn.SqlConn)
                         Application.DoEvents()
                         End
                     End If
@@ -309,6 +309,7 @@ Partial Public Class Form1
             Dim przeszukiwanyKlucz As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Control Panel\\Desktop", True)
             przeszukiwanyKlucz.SetValue("ForegroundFlashCount", 0)
             przeszukiwanyKlucz.SetValue("ForegroundLockTimeout", 0)
+            przeszukiwanyKlucz.Close()
         Catch ex As Exception
             wynik = False
         End Try
@@ -442,7 +443,7 @@ Partial Public Class Form1
         End If
 
         For Each row As DataGridViewRow In DGVdane.Rows
-            If CBool(row.Cells("wybrany").Value) Then wybrano = True : Exit For
+            If Not IsDBNull(row.Cells("wybrany").Value) AndAlso CBool(row.Cells("wybrany").Value) Then wybrano = True : Exit For
         Next
 
         ' With nothing ticked and exactly one row selected, that row is ticked so a single
@@ -529,7 +530,7 @@ Partial Public Class Form1
                         ' A row is processed only when it is ticked and has a number, a
                         ' positive warehouse and a positive document id. Its own warehouse is
                         ' passed on as MagDst.
-                        If CBool(dgvr.Cells("wybrany").Value) AndAlso Not IsDBNull(dgvr.Cells("dok_NrPelny").Value) AndAlso (dgvr.Cells("dok_NrPelny").Value IsNot Nothing) AndAlso Not IsDBNull(dgvr.Cells("dok_Magid").Value) AndAlso (dgvr.Cells("dok_Magid").Value > 0) AndAlso Not IsDBNull(dgvr.Cells("dok_id").Value) AndAlso (dgvr.Cells("dok_id").Value > 0) Then
+                        If Not IsDBNull(dgvr.Cells("wybrany").Value) AndAlso CBool(dgvr.Cells("wybrany").Value) AndAlso Not IsDBNull(dgvr.Cells("dok_NrPelny").Value) AndAlso (dgvr.Cells("dok_NrPelny").Value IsNot Nothing) AndAlso Not IsDBNull(dgvr.Cells("dok_Magid").Value) AndAlso (dgvr.Cells("dok_Magid").Value > 0) AndAlso Not IsDBNull(dgvr.Cells("dok_id").Value) AndAlso (dgvr.Cells("dok_id").Value > 0) Then
                             DokSrcNrPelny = CType(dgvr.Cells("dok_NrPelny").Value, String)
                             DokSrcId = CInt(dgvr.Cells("dok_id").Value)
 

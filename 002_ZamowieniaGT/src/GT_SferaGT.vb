@@ -618,7 +618,7 @@ Public Class GT_SferaGT
                     blad(OstatniKomunikatBledu)
                     Application.DoEvents()
                 End If
-                ok = True
+                ok = False
             End Try
         End If
         Return ok
@@ -644,7 +644,7 @@ Public Class GT_SferaGT
                         _OstatniKomunikatBledu = "Obiekt nie wspierany przez program"
                 End Select
             End If
-            _OstatniKomunikatBledu = ""
+            If x IsNot Nothing Then _OstatniKomunikatBledu = ""
         Catch ex As Exception
             _OstatniKomunikatBledu = blad_opis("Błąd ustawienia managera kontrahentów. ", ex)
             If LPokazujKomunikaty Then
@@ -674,7 +674,7 @@ Public Class GT_SferaGT
                         _OstatniKomunikatBledu = "Obiekt nie wspierany przez program"
                 End Select
             End If
-            _OstatniKomunikatBledu = ""
+            If x IsNot Nothing Then _OstatniKomunikatBledu = ""
         Catch ex As Exception
             _OstatniKomunikatBledu = blad_opis("Błąd ustawienia managera towarów. ", ex)
             If LPokazujKomunikaty Then
@@ -700,7 +700,7 @@ Public Class GT_SferaGT
             Else
                 _OstatniKomunikatBledu = "Obiekt nie wspierany przez program"
             End If
-            _OstatniKomunikatBledu = ""
+            If x IsNot Nothing Then _OstatniKomunikatBledu = ""
         Catch ex As Exception
             _OstatniKomunikatBledu = blad_opis("Błąd ustawienia managera dokumentów. ", ex)
             If LPokazujKomunikaty Then
@@ -730,7 +730,7 @@ Public Class GT_SferaGT
                         _OstatniKomunikatBledu = "Obiekt nie wspierany przez program"
                 End Select
             End If
-            _OstatniKomunikatBledu = ""
+            If x IsNot Nothing Then _OstatniKomunikatBledu = ""
         Catch ex As Exception
             _OstatniKomunikatBledu = blad_opis("Błąd ustawienia managera dokumentów. ", ex)
             If LPokazujKomunikaty Then
@@ -763,7 +763,7 @@ Public Class GT_SferaGT
                         _OstatniKomunikatBledu = "Obiekt nie wspierany przez program"
                 End Select
             End If
-            _OstatniKomunikatBledu = ""
+            If x IsNot Nothing Then _OstatniKomunikatBledu = ""
         Catch ex As Exception
             _OstatniKomunikatBledu = blad_opis("Błąd ustawienia managera dokumentów. ", ex)
             If LPokazujKomunikaty Then
@@ -793,7 +793,7 @@ Public Class GT_SferaGT
                         _OstatniKomunikatBledu = "Obiekt nie wspierany przez program"
                 End Select
             End If
-            _OstatniKomunikatBledu = ""
+            If x IsNot Nothing Then _OstatniKomunikatBledu = ""
         Catch ex As Exception
             _OstatniKomunikatBledu = blad_opis("Błąd ustawienia managera dokumentów. ", ex)
             If LPokazujKomunikaty Then

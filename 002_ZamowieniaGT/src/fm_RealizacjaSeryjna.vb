@@ -69,12 +69,12 @@ Public Class fm_RealizacjaSeryjna
                 TipShowUni(ch_DrukujDokument, ToolTip1, "Ustaw parametry wydruku", True, 1.5D)
                 Exit Sub
             End If
+        End If
 
-            ' The fiscal device is validated only when printing is on.
-            If ch_Fiskalizuj.Checked AndAlso cmbM_Fiskalne.WybraneId < 1 Then
-                TipShowUni(ch_DrukujDokument, ToolTip1, "Ustaw drukarkę fiskalną", True, 1.5D)
-                Exit Sub
-            End If
+        ' The fiscal device is validated whether printing is on or not.
+        If ch_Fiskalizuj.Checked AndAlso cmbM_Fiskalne.WybraneId < 1 Then
+            TipShowUni(ch_DrukujDokument, ToolTip1, "Ustaw drukarkę fiskalną", True, 1.5D)
+            Exit Sub
         End If
 
         If cmbM_FormaPlatnosci.WybraneId = 2 Then
@@ -101,7 +101,8 @@ Public Class fm_RealizacjaSeryjna
             Exit Sub
         End If
 
-        If cmbM_Status.WybraneId < 1 Then
+        ' A ZD target (type 15) has no status list.
+        If DokParamDst.DokTyp <> 15 AndAlso cmbM_Status.WybraneId < 1 Then
             TipShowUni(lk_DokStatus, ToolTip1, "Wybierz status dokumentu", True, 1.5D)
             Exit Sub
         End If
@@ -597,11 +598,11 @@ Public Class fm_RealizacjaSeryjna
                     KredytDomyślny = -1
                 End If
 
-                ' Credit stays enabled only when a positive su_KredytSprId is configured. With
-                ' su_KredytSpr on but no id, it is disabled as well.
+                ' Credit stays enabled when su_KredytSpr is on; a positive su_KredytSprId is its
+                ' default.
                 If KredytDomyślny > -2 AndAlso Not IsDBNull(DTSulo.Rows(0)("su_KredytSprId")) _
-                    AndAlso DTSulo.Rows(0)("su_KredytSprId") > 0 Then
-                    KredytDomyślny = DTSulo.Rows(0)("su_KredytSprId")
+                    AndAlso DTSulo.Rows(0)("su_KredytSprId") > 0 Then KredytDomyślny = DTSulo.Rows(0)("su_KredytSprId")
+                If KredytDomyślny > -2 Then
                     SelectString = "SELECT fp_id, fp_Nazwa, fp_Termin FROM dbo.sl_FormaPlatnosci" &
                          " WHERE fp_Aktywna=1 AND fp_Typ=3 ORDER BY fp_nazwa"
                     If sql_Select(Form1.Myconn.SqlConn, True, DtFormyP, SelectString, "Błąd odczytu form płatności Kredyt Sprzedaż", Nothing, 1500, Nothing) _
@@ -733,7 +734,7 @@ Public Class fm_RealizacjaSeryjna
                 cmbM_FlagaSrc.WybierzBrak()
             End If
         Else
-            lk_FlagaDst.Enabled = False
+            lk_FlagaSrc.Enabled = False
         End If
 
         If cmbM_Kategoria.Init(lk_Kategoria, True, "Przepisz z dokumentu źródłowego", True, "Z parametrów dokumentu docelowego, domyślnie dla typu", False) Then

@@ -154,12 +154,28 @@ Public Class RealizacjaLaczacTests
                 zk = CInt(nowy)
             Next
             Assert.Equal(2, Okna.Komunikaty.Skip(n).Count(Function(k) k.StartsWith("Brak towaru na stanie do automatycznego wystawienia dokumentu.")))
+
+            ' Dwa zamówienia: jedno różnicowe na całą resztę, z numerem nowszego i literą A.
+            t = Towar(3)
+            Dim a = NoweZk(1, Nothing, {t, 2, 100}), b = NoweZk(1, Nothing, {t, 3, 100})
+            Dim przed = W("SELECT MAX(dok_Id) FROM dok__Dokument")
+            Okna.Komunikat("Brak towaru na stanie do automatycznego wystawienia dokumentu", "OK")
+            WOknie(Sub(g)
+                       g.CurrentCell = g.Rows(0).Cells("Ilosc")
+                       g.BeginEdit(True) : g.EditingControl.Text = "3" : g.EndEdit()
+                   End Sub, "Zapisz")
+            Okna.Komunikat("Czy utworzyć zamówienie różnicowe ?", "Yes")
+            Realizuj(u.F, 2, a, b)
+            Assert.Equal("ZK " & W("SELECT dok_Nr FROM dok__Dokument WHERE dok_Id=" & b) & "A/MAG/2026|" & t & "|2",
+                         Wiersze("SELECT dok_NrPelny, ob_TowId, ob_Ilosc FROM dok__Dokument INNER JOIN dok_Pozycja ON ob_DokHanId=dok_Id WHERE dok_Typ=16 AND dok_Id>" & przed))
         End Using
     End Sub
 
     ''' <summary>
     ''' Wstępne MM (ch_genMM) przy magazynie docelowym innym niż źródłowy: MM z MAG do SKLEP z uwagą
-    ''' "Przesunięcie MM do:", potem FS w SKLEP; flaga ZK wymienia MM; magazyn Sfery wraca do MAG.
+    ''' "Przesunięcie MM do:", potem FS w SKLEP; flaga ZK wymienia MM; magazyn Sfery wraca do MAG. Źródłowy
+    ''' SKLEP i docelowy MAG, w którym jest Sfera: MM z SKLEP do MAG, FS w MAG. Magazynu, którego nie ma,
+    ''' UstawMagazyn nie ustawia.
     ''' </summary>
     <Fact>
     Public Sub WstepneMmIDokumentWMagazynieDocelowym()
@@ -177,6 +193,26 @@ Public Class RealizacjaLaczacTests
             Assert.Equal("1|3;3|0", Wiersze("SELECT st_MagId, st_Stan FROM tw_Stan WHERE st_TowId=" & t & " ORDER BY st_MagId"))
             Assert.StartsWith("Dokument MM wstępny, powiązany: " & W("SELECT dok_NrPelny FROM dok__Dokument WHERE dok_Id=" & mm),
                               W("SELECT flw_Komentarz FROM fl_Wartosc WHERE flw_IdObiektu=" & zk))
+            Assert.Equal(1, u.F.OSF.MagazynId())
+
+            t = Towar(0)
+            Srodowisko.Wykonaj("INSERT INTO tw_Stan (st_TowId, st_MagId, st_Stan) VALUES (" & t & ", 3, 4)")
+            u.F.OSF.UstawMagazyn(3)
+            zk = NoweZk(1, Nothing, {t, 2, 100})
+            u.F.OSF.UstawMagazyn(1)
+            u.F.opc_MagSrc.ZaznaczID(1, False) : u.F.opc_MagSrc.ZaznaczID(3, True)
+            Try
+                u.F.cmbM_MagDst.WybierzOpcjeID(3) : u.F.cmbM_MagDst.WybierzOpcjeID(1)
+                u.F.ch_genMM.Checked = True
+                mm = Realizuj(u.F, 9, zk)
+            Finally
+                u.F.opc_MagSrc.ZaznaczID(3, False) : u.F.opc_MagSrc.ZaznaczID(1, True)
+            End Try
+            Assert.Equal("3|1", Wiersze("SELECT dok_MagId, dok_OdbiorcaId FROM dok__Dokument WHERE dok_Id=" & mm))
+            Assert.Equal("1", W("SELECT dok_MagId FROM dok__Dokument WHERE dok_Typ=2 AND dok_DoDokId=" & zk))
+            Assert.Equal(1, u.F.OSF.MagazynId())
+            Okna.Komunikat("Błąd ustawienia magazynu", "OK")
+            Assert.False(u.F.OSF.UstawMagazyn(99))
             Assert.Equal(1, u.F.OSF.MagazynId())
         End Using
     End Sub

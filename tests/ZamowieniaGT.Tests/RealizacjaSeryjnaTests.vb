@@ -7,7 +7,7 @@ Imports ZamowieniaGT
 Public Class RealizacjaSeryjnaTests
 
     ' Rodzaje docelowe na liście cmbM_rodzaj (id = indeks + 1).
-    Private Const NaFS As Integer = 1, NaWZ As Integer = 5
+    Private Const NaFS As Integer = 1, NaWZ As Integer = 5, NaZD As Integer = 13
 
     Private Function NoweZK(f As Form1, kh As Integer, ParamArray poz As Integer()()) As Integer
         Return DaneTestowe.NowyDokument(f, f.OSF.DokManager().DodajZK(), kh, poz)
@@ -217,8 +217,8 @@ Public Class RealizacjaSeryjnaTests
     End Sub
 
     ''' <summary>
-    ''' Form1.11: płatność z ZK w proporcjach (po 1/3 gotówka, przelew, termin 14 dni) na FS o innej kwocie (ceny
-    ''' z kartoteki): przelew i termin zaokrąglone, gotówka bierze resztę, termin zachowuje liczbę dni.
+    ''' Form1.11: płatność z ZK w proporcjach (po 1/4 gotówka, przelew, termin 14 dni, raty) na FS o innej kwocie
+    ''' (ceny z kartoteki): każda forma w tej samej części, raty z kredytem ZK, termin zachowuje liczbę dni.
     ''' </summary>
     <Fact>
     Public Sub PlatnoscZZamowieniaWProporcjach()
@@ -228,15 +228,47 @@ Public Class RealizacjaSeryjnaTests
         Dim poz = dok.Pozycje.Dodaj(12)
         poz.IloscJm = 2 : poz.CenaNettoPrzedRabatem = 300
         dok.Przelicz()
-        dok.PlatnoscPrzelewKwota = 200 : dok.PlatnoscKredytKwota = 200 : dok.PlatnoscKredytTermin = Today.AddDays(14)
+        dok.PlatnoscPrzelewKwota = 150 : dok.PlatnoscKredytKwota = 150 : dok.PlatnoscKredytTermin = Today.AddDays(14)
+        dok.PlatnoscRatyKwota = 150 : dok.PlatnoscRatyId = 6
         dok.Przelicz()
         dok.Zapisz()
         Dim zk = CInt(dok.Identyfikator)
         Realizuj(f, NaFS, Sub(d) d.cmbM_Ceny.WybierzOpcjeID(2), zk)
         Dim fs = Wiersz("SELECT * FROM dok__Dokument WHERE dok_Typ=2 AND dok_DoDokId=" & zk)
         Assert.Equal(1000D, CDec(fs("dok_WartBrutto")))
-        Assert.Equal({333.33D, 333.33D, 333.34D}, {CDec(fs("dok_KwPrzelew")), CDec(fs("dok_KwDoZaplaty")), CDec(fs("dok_KwGotowka"))})
+        Assert.Equal({250D, 250D, 250D, 250D}, {CDec(fs("dok_KwPrzelew")), CDec(fs("dok_KwDoZaplaty")), CDec(fs("dok_KwKredyt")), CDec(fs("dok_KwGotowka"))})
+        Assert.Equal(6, CInt(fs("dok_KredytId")))
         Assert.Equal(14, CDate(fs("dok_PlatTermin")).Subtract(CDate(fs("dok_DataWyst"))).Days)
+    End Sub
+
+    ''' <summary>
+    ''' Okno ustawień: fiskalizacja bez wydruku przy dwóch drukarkach fiskalnych nie przechodzi bez wybrania
+    ''' drukarki, wybrana trafia do FS; rodzaj docelowy ZD (bez listy statusów) daje się potwierdzić.
+    ''' </summary>
+    <Fact>
+    Public Sub OknoWymagaDrukarkiFiskalnejIPrzyjmujeZD()
+        Dim f = ProgramTestowy.Uruchomiony()
+        Dim a = NoweZK(f, 1, {4, 1}), b = NoweZK(f, 1, {4, 1})
+        Srodowisko.Wykonaj("INSERT INTO uf_Urzadzenie (uur_Id, uur_IdSterownik, uur_Nazwa) VALUES (4, 1, 'Druga'); " &
+                           "INSERT INTO uf_Konfiguracja (uko_Id, uko_IdUrzadzenie, uko_Nazwa, uko_Komputer, uko_Siec) VALUES (4, 4, 'Druga', 'DEMO-PC', 1); " &
+                           "INSERT INTO uf_KonfiguracjaProfil (ukp_Id, ukp_KonfiguracjaId, ukp_UzytkId) VALUES (2, 4, 2)")
+        Dim wynik As Integer
+        Try
+            Realizuj(f, NaFS, Sub(d)
+                                  d.ch_DrukujDokument.Checked = True : d.ch_Fiskalizuj.Checked = True : d.ch_DrukujDokument.Checked = False
+                                  d.bt_realizuj.PerformClick()
+                                  wynik = d.Wynik
+                                  d.cmbM_Fiskalne.WybierzOpcjeID(4)
+                              End Sub, a)
+        Finally
+            Srodowisko.Wykonaj("DELETE FROM uf_KonfiguracjaProfil WHERE ukp_Id=2; DELETE FROM uf_Konfiguracja WHERE uko_Id=4; DELETE FROM uf_Urzadzenie WHERE uur_Id=4")
+        End Try
+        Assert.Equal(0, wynik)
+        Dim fs = Wiersz("SELECT dok_Id, dok_NrPelny FROM dok__Dokument WHERE dok_Typ=2 AND dok_DoDokId=" & a)
+        Assert.Contains("RejestrujNaUF dokument=" & fs(1).ToString & " id=" & fs(0).ToString & " drukarkaFiskalna=4", StubLog())
+        Realizuj(f, NaZD, Sub(d)
+                          End Sub, b)
+        Assert.Equal(15, Liczba("SELECT W.dok_Typ FROM dok__Dokument Z INNER JOIN dok__Dokument W ON W.dok_Id=Z.dok_DoDokId WHERE Z.dok_Id=" & b))
     End Sub
 
     ''' <summary>
