@@ -434,8 +434,11 @@ Public Class ListaTests
             f.FiltrujF8ToolStripMenuItem.PerformClick()
             f.tx_left_filtr.Text = "ABC"
             f.bt_left_filtr_ok.PerformClick()
-            Okna.Gdy(Of PrintPreviewDialog)(
-                Sub(d)
+            ' Bez drukarki podgląd Mono sam zgłasza "No printers are installed." (gdy zdąży przed testem);
+            ' okno podglądu jest zamykane dopiero po zamknięciu tego komunikatu.
+            Okna.Gdy(Function(x) TypeOf x Is PrintPreviewDialog AndAlso Not Application.OpenForms.Cast(Of Form).Any(AddressOf Okna.JestKomunikatem),
+                Sub(x)
+                    Dim d = CType(x, PrintPreviewDialog)
                     prt = CType(CType(pole(d.Document, GetType(Printing.PrintDocument), "PrintPage"), [Delegate]).Target, DataGridPrinter)
                     Dim pc As New Printing.PreviewPrintController
                     d.Document.PrintController = pc
@@ -464,7 +467,7 @@ Public Class ListaTests
             f.DrukujListęToolStripMenuItem.PerformClick()
             Assert.True(drukarka)
             Assert.Equal(Not jestDrukarka, Okna.Komunikaty.Any(Function(k) k.Contains("Błąd wydruku listy")))
-            Assert.Empty(Okna.Nieoczekiwane.Skip(bylo))
+            Assert.Empty(Okna.Nieoczekiwane.Skip(bylo).Where(Function(k) jestDrukarka OrElse k <> "No printers are installed."))
         Finally
             Przywroc(f)
         End Try
