@@ -434,8 +434,8 @@ Public Class ListaTests
             f.FiltrujF8ToolStripMenuItem.PerformClick()
             f.tx_left_filtr.Text = "ABC"
             f.bt_left_filtr_ok.PerformClick()
-            ' Bez drukarki podgląd Mono sam zgłasza "No printers are installed." (gdy zdąży przed testem);
-            ' okno podglądu jest zamykane dopiero po zamknięciu tego komunikatu.
+            ' Bez drukarki podgląd Mono sam zgłasza "No printers are installed." (gdy zdąży przed testem; to nie
+            ' komunikat programu); okno podglądu jest zamykane dopiero po zamknięciu tego komunikatu.
             Okna.Gdy(Function(x) TypeOf x Is PrintPreviewDialog AndAlso Not Application.OpenForms.Cast(Of Form).Any(AddressOf Okna.JestKomunikatem),
                 Sub(x)
                     Dim d = CType(x, PrintPreviewDialog)
@@ -452,6 +452,7 @@ Public Class ListaTests
                     End Try
                 End Sub)
             f.PodglądwydrukuListyToolStripMenuItem.PerformClick()
+            If Not jestDrukarka Then Okna.Nieoczekiwane.Remove("No printers are installed.")
             Assert.Equal("Lista dokumentów z okresu: 01.12.2026 - 31.12.2026", prt.Title)
             Assert.Equal(If(jestDrukarka, 1, -1), strony)
             Assert.Equal(Kolumny(f), String.Join(",", CType(pole(prt, GetType(DataGridPrinter), "Kolumny"), List(Of DataGridViewColumn)).Select(Function(c) c.Name)))
@@ -467,7 +468,7 @@ Public Class ListaTests
             f.DrukujListęToolStripMenuItem.PerformClick()
             Assert.True(drukarka)
             Assert.Equal(Not jestDrukarka, Okna.Komunikaty.Any(Function(k) k.Contains("Błąd wydruku listy")))
-            Assert.Empty(Okna.Nieoczekiwane.Skip(bylo).Where(Function(k) jestDrukarka OrElse k <> "No printers are installed."))
+            Assert.Empty(Okna.Nieoczekiwane.Skip(bylo))
         Finally
             Przywroc(f)
         End Try
