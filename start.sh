@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Start programu z zastępnikami: buduje, uruchamia zastępnik SQL Servera (stubs/SqlServer/start.sh:
-# przy pierwszym starcie tworzy bazę demo i wykonuje 002_ZamowieniaGT/sql/*.sql), rejestruje ProgId
+# przy pierwszym starcie tworzy bazę demo i wykonuje ZamowieniaGT/sql/*.sql), rejestruje ProgId
 # DbMan.CoScrambler w rejestrze Mono (HKCR\DbMan.CoScrambler\CLSID) i uruchamia ZamowieniaGT.exe
 # (albo, z argumentem "zestawienie", przykład hosta Subiekta GT startujący program przez wtyczkę).
 set -euo pipefail
@@ -11,7 +11,7 @@ stubs/SqlServer/start.sh
 klucz="${MONO_REGISTRY_PATH:-/etc/mono/registry}/ClassesRoot/dbman.coscrambler/clsid"
 mkdir -p "$klucz"
 printf '<values>\n<value name=""\ntype="string">{358DFEB7-A577-46CC-B684-58B8920F35FF}</value>\n</values>\n' > "$klucz/values.xml"
-PROGRAM=002_ZamowieniaGT/src/bin/Debug/net48
+PROGRAM=ZamowieniaGT/src/bin/Debug/net48
 if [ "${1:-}" = "zestawienie" ]; then
   # Przykład hosta: Subiekt GT uruchamia program jako zestawienie własne (ZestManLib) z operatorem i magazynem.
   shift

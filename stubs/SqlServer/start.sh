@@ -1,6 +1,6 @@
 #!/bin/bash
 # Zastępczy SQL Server (stubs/SqlServer): start w tle, gdy nie działa; "stop" zatrzymuje.
-# Przy pierwszym starcie tworzy bazę SubiektDemo z demo/schema.sql + demo/data.sql i wykonuje 002_ZamowieniaGT/sql/*.sql.
+# Przy pierwszym starcie tworzy bazę SubiektDemo z demo/schema.sql + demo/data.sql i wykonuje ZamowieniaGT/sql/*.sql.
 # SQLSERVER_PORT (domyślnie Port z SqlServer.ini) i SQLSERVER_DANE (domyślnie stubs/SqlServer/dane) – własna instancja.
 set -e
 DIR="$(cd "$(dirname "$0")" && pwd)"
@@ -27,7 +27,7 @@ fi
 
 if [ ! -f "$DANE/SubiektDemo.db" ]; then
   ARGS=(--sqlite "$DIR/demo/schema.sql" --sqlite "$DIR/demo/data.sql")
-  for f in "$DIR"/../../002_ZamowieniaGT/sql/*.sql; do [ -f "$f" ] && ARGS+=(--tsql "$f"); done
+  for f in "$DIR"/../../ZamowieniaGT/sql/*.sql; do [ -f "$f" ] && ARGS+=(--tsql "$f"); done
   if ! mono "$EXE" --dane "$DANE" --baza SubiektDemo "${ARGS[@]}"; then
     rm -f "$DANE"/SubiektDemo.db*
     echo "Nie udało się utworzyć bazy SubiektDemo" >&2; exit 1

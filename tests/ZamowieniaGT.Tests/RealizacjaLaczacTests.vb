@@ -91,7 +91,7 @@ Public Class RealizacjaLaczacTests
     End Sub
 
     ''' <summary>
-    ''' Ceny i płatność z ZK (Form1.3): ZK od cen brutto z rabatem i kartą → FS od brutto, karta; ZK w EUR
+    ''' Ceny i płatność z ZK (Form1.RealizacjaLaczac): ZK od cen brutto z rabatem i kartą → FS od brutto, karta; ZK w EUR
     ''' z przelewem → FS w EUR po kursie wg dok_Parametr (średni NBP z dnia poprzedniego), przelew;
     ''' kredyt kupiecki 14 dni → termin płatności; raty → kwota i forma rat.
     ''' </summary>

@@ -188,7 +188,7 @@ Public Class RealizacjaSeryjnaTests
     End Sub
 
     ''' <summary>
-    ''' Form1.10: kontrahent z pola własnego ZK (pwd_Kontrahent01), odbiorca z dokumentu źródłowego, cesja płatności
+    ''' Form1.PrzerobDokument: kontrahent z pola własnego ZK (pwd_Kontrahent01), odbiorca z dokumentu źródłowego, cesja płatności
     ''' na odbiorcę; ZK bez pola własnego (pierwsze na liście) – błąd w oknie wyniku i brak FS: z "Przerwij realizację
     ''' po wystąpieniu błędu" seria kończy się na nim, bez tej opcji idzie dalej.
     ''' </summary>
@@ -217,7 +217,7 @@ Public Class RealizacjaSeryjnaTests
     End Sub
 
     ''' <summary>
-    ''' Form1.11: płatność z ZK w proporcjach (po 1/4 gotówka, przelew, termin 14 dni, raty) na FS o innej kwocie
+    ''' Form1.PrzepiszDokument: płatność z ZK w proporcjach (po 1/4 gotówka, przelew, termin 14 dni, raty) na FS o innej kwocie
     ''' (ceny z kartoteki): każda forma w tej samej części, raty z kredytem ZK, termin zachowuje liczbę dni.
     ''' </summary>
     <Fact>
