@@ -11,69 +11,67 @@ Partial Public Class Form1
     ''' Finally it flags and marks the sources and offers a difference order for undelivered
     ''' quantities.
     ''' </summary>
-    Private Sub bt_zrealizuj_Click(sender As Object, e As EventArgs) Handles bt_ZrealizujGrupujac.Click
+    Private Sub bt_ZrealizujGrupujac_Click(sender As Object, e As EventArgs) Handles bt_ZrealizujGrupujac.Click
         Dim NumerID As Integer
-        Dim dOldGenRozMm As Date
-        Dim i, actMag, ZamMag, MagId, IDNrDocZR, iIdtmp As Integer
+        Dim dZamZrodloData As Date
+        Dim i, actMag, ZamMag, MagId, MMWstepnyId, iIdtmp As Integer
         Dim sDok2Zam As String = ""
         Dim sZapZam As String = "Wybrano dokumenty: " & NewLine(1)
         Dim sZapytanie As String
         Dim sUwagi1 As String = ""
         Dim sOpisDok As String = ""
-        Dim val As String = ""
-        Dim oNazewnik() As String
-        Dim GenNrRoz As String = ""
-        Dim GetZamSql1 As String = ""
+        Dim sWaluta As String = ""
+        Dim CzesciOpisu() As String
+        Dim KolumnaPozDocelowa As String = ""
+        Dim KolumnaPozZrodla As String = ""
         Dim sNrDok2Zam As String = ""
         Dim UwagiDok As String = ""
         Dim sTemp As String
-        Dim GenRozSub As Boolean = False
-        Dim bAnuluj As Boolean = False
-        Dim bNeedSub As Boolean = False
-        Dim bOdbiorcaKontrach As Boolean = False
-        Dim ValLicz As Boolean = False
-        Dim bNiepelnaRealizacja As Boolean = False
-        Dim bNeedPrzeliczNaBrutto As Boolean = False
-        Dim bZaliczki As Boolean = False
+        Dim bAutoZaznaczono As Boolean = False
+        Dim bSaZrealizowane As Boolean = False
+        Dim bRozniKontrahenci As Boolean = False
+        Dim bRozniOdbiorcy As Boolean = False
+        Dim bRozneWaluty As Boolean = False
+        Dim bRozneFormyPlatnosci As Boolean = False
+        Dim bRozneCenyTyp As Boolean = False
+        Dim bRoznePodTypy As Boolean = False
         Dim bRodzajOperacjiVat As Boolean = False
-        Dim bIstniejePA As Boolean = False
-        Dim bsql1 As Boolean
-        Dim bsql1Pelnil As Boolean = False
+        Dim bZaznaczono As Boolean = False
+        Dim bOdczytOk As Boolean
+        Dim bJestRoznica As Boolean = False
         Dim bSymul As Boolean = False
-        Dim iPlatnikId, iOdbiorcaId, RodzajOperacjiVat, CenyTypOLD, CenyTyp, iTypTmp, iPlatTerminDniOLD, iFormaZapl, iPlatTerminDni, iKredytId, iKartaId As Integer
-        Dim bFLgr As New DataTable
-        Dim bFL2 As New DataTable
-        Dim BFLgr2 As New DataTable
-        Dim ZamNoweSub As New DataTable
-        Dim bZamNowy As New DataTable
+        Dim iPlatnikId, iOdbiorcaId, RodzajOperacjiVat, CenyTypOLD, CenyTyp, iTypTmp, iFormaZaplOLD, iFormaZapl, iPlatTerminDni, iKredytId, iKartaId As Integer
+        Dim dtPozTow As New DataTable
+        Dim dtPozRoznicowe As New DataTable
+        Dim dtFlaga As New DataTable
+        Dim dtRozszerzenia As New DataTable
+        Dim dtZamowienia As New DataTable
         Dim oRow As DataRow
         Dim sNumer, NrPelnyTmp As String
         Dim oDokZam As InsERT.SuDokument
         Dim SubiektTypDok As Short = -1
-        Dim oTypPod As Short = -1
+        Dim iPodTyp As Short = -1
         Dim SubiektFlgIdGrupy As Short = -1
         Dim bFlagaExist As Boolean
         Dim ListaId As New List(Of Integer)
-        Dim TypFiskalny As Boolean = False
+        Dim bZrodloZamowienia As Boolean = False
         Dim sNrFlag As String = ""
-        Dim iOldGenRoz As Integer = -1
-        Dim iOldGenRozMm As Integer = -1
+        Dim iZamZrodloId As Integer = -1
+        Dim iZamZrodloNr As Integer = -1
         Dim dDataWyst, DataPowRel As Date
-        Dim LenKol1 As String = ""
-        Dim srctyp As Integer
-        Dim bNeedRepaStudio As Boolean
-        Dim bNeedParagonoPelnowartosciowa As Boolean = False
-        Dim iTyp As Integer
-        Dim dNumer As Integer, dataDoc As Date, dataDocNrPelny As String
+        Dim sNrRozszerzenie As String = ""
+        Dim iTypDocelowy As Integer
+        Dim bJestPodTyp2 As Boolean
+        Dim bZrodloZK As Boolean = False
         Dim oWiersz As DataGridViewRow
 
         ' Only source kinds 1 and 2 get the status checks, fulfilled marking and difference order.
         ' Kind 1 also gets the payment comparison and later spawns ZK; kind 2 spawns ZD.
         If cmbM_rodzaj_src.WybraneId = 1 Or cmbM_rodzaj_src.WybraneId = 2 Then
-            TypFiskalny = True
+            bZrodloZamowienia = True
         End If
         If cmbM_rodzaj_src.WybraneId = 1 Then
-            bNeedParagonoPelnowartosciowa = True
+            bZrodloZK = True
         End If
 
         ' While a document opened by wyswietl_dok is still being edited, WatekTrwa stays True. The
@@ -87,8 +85,8 @@ Partial Public Class Form1
         ' and 16. A row with np_NrRoz=0 for either type stops the run before any document is
         ' created.
         If konf.VBool8 And (cmbM_rodzaj_src.WybraneId = 1 Or cmbM_rodzaj_src.WybraneId = 2) Then
-            If Not (sql_Select(Myconn.SqlConn, True, bFLgr, "SELECT np_Typ FROM dbo.nr_Parametr WHERE np_NrRoz=0 AND np_Typ IN (15,16)", "Błąd sprawdzania rozszerzeń numerów dla ZK/ZD", Nothing, 1500, Nothing)) Then Exit Sub
-            If bFLgr.Rows.Count > 0 Then
+            If Not (sql_Select(Myconn.SqlConn, True, dtPozTow, "SELECT np_Typ FROM dbo.nr_Parametr WHERE np_NrRoz=0 AND np_Typ IN (15,16)", "Błąd sprawdzania rozszerzeń numerów dla ZK/ZD", Nothing, 1500, Nothing)) Then Exit Sub
+            If dtPozTow.Rows.Count > 0 Then
                 blad("Włączono w konfiguracji programu tworzenie zamówień różnicowych z tym samym numerem, nie włączono natomiast w konfiguracji Subiekta rozszerzeń numerów dla ZK/ZD. Anulowano przekształcanie zamówienia.", Nothing, Nothing, Nothing)
                 Exit Sub
             End If
@@ -99,58 +97,58 @@ Partial Public Class Form1
         iPlatnikId = -1
         iOdbiorcaId = -1
         CenyTypOLD = -1
-        IDNrDocZR = -1
+        MMWstepnyId = -1
         RodzajOperacjiVat = -1
         iKredytId = -1
         iKartaId = -1
         iPlatTerminDni = -1
-        iPlatTerminDniOLD = -1
-        oTypPod = -1
-        bZaliczki = False
-        bNeedRepaStudio = False
+        iFormaZaplOLD = -1
+        iPodTyp = -1
+        bRoznePodTypy = False
+        bJestPodTyp2 = False
 
         'Sprawdzenie. czy zaznaczono zam-ia
         For i = 0 To DGVdane.Rows.Count - 1
             If Not IsDBNull(DGVdane.Rows(i).Cells("wybrany").Value) AndAlso CBool(DGVdane.Rows(i).Cells("wybrany").Value) Then
-                bIstniejePA = True
+                bZaznaczono = True
                 Exit For
             End If
         Next i
 
-        ' With nothing ticked but exactly one row selected, that row is ticked. GenRozSub then
+        ' With nothing ticked but exactly one row selected, that row is ticked. bAutoZaznaczono then
         ' forces the grid reload at the end even if no document is saved.
-        If Not bIstniejePA AndAlso DGVdane.SelectedRows.Count = 1 Then
+        If Not bZaznaczono AndAlso DGVdane.SelectedRows.Count = 1 Then
             DGVdane.SelectedRows(0).Cells("wybrany").Value = True
-            GenRozSub = True
+            bAutoZaznaczono = True
         End If
-        bIstniejePA = False
+        bZaznaczono = False
 
         For i = 0 To DGVdane.Rows.Count - 1
             If Not IsDBNull(DGVdane.Rows(i).Cells("wybrany").Value) AndAlso CBool(DGVdane.Rows(i).Cells("wybrany").Value) Then
                 oWiersz = DGVdane.Rows(i)
                 If Not String.IsNullOrEmpty(sDok2Zam) Then sDok2Zam &= ", "
-                If TypFiskalny Then
+                If bZrodloZamowienia Then
                     ' Rows with statusreal other than 0 or 5 do not block the run. They only add a
                     ' warning to the second confirmation.
                     If oWiersz.Cells("statusreal").Value <> 0 And oWiersz.Cells("statusreal").Value <> 5 Then
-                        bAnuluj = True
+                        bSaZrealizowane = True
                     End If
 
-                    ' bZaliczki becomes True when ticked rows differ in dok_PodTyp. A ZKzal
+                    ' bRoznePodTypy becomes True when ticked rows differ in dok_PodTyp. A ZKzal
                     ' difference order is only made when all rows share PodTyp 1.
-                    If oTypPod <> oWiersz.Cells("dok_PodTyp").Value Then
-                        If oTypPod <> -1 Then bZaliczki = True
-                        oTypPod = oWiersz.Cells("dok_PodTyp").Value
+                    If iPodTyp <> oWiersz.Cells("dok_PodTyp").Value Then
+                        If iPodTyp <> -1 Then bRoznePodTypy = True
+                        iPodTyp = oWiersz.Cells("dok_PodTyp").Value
                     End If
                 End If
 
-                If bNeedParagonoPelnowartosciowa Then
+                If bZrodloZK Then
                     ' Two baselines are kept here. iPlatTerminDni holds the payment term in days.
-                    ' iPlatTerminDniOLD is reused to hold the payment form code. Any difference
-                    ' sets bNiepelnaRealizacja, which withholds the payment data from the target
+                    ' iFormaZaplOLD holds the payment form code. Any difference
+                    ' sets bRozneFormyPlatnosci, which withholds the payment data from the target
                     ' document.
                     If Not IsDBNull(oWiersz.Cells("dok_PlatTerminDni").Value) AndAlso oWiersz.Cells("dok_PlatTerminDni").Value <> iPlatTerminDni Then
-                        If iPlatTerminDni <> -1 Then bNiepelnaRealizacja = True
+                        If iPlatTerminDni <> -1 Then bRozneFormyPlatnosci = True
                         iPlatTerminDni = oWiersz.Cells("dok_PlatTerminDni").Value
                     End If
                     ' The payment form is taken from the first positive amount in this order: cash
@@ -171,16 +169,16 @@ Partial Public Class Form1
                     ElseIf Not IsDBNull(oWiersz.Cells("dok_KwPrzelew").Value) AndAlso oWiersz.Cells("dok_KwPrzelew").Value > 0 Then
                         iFormaZapl = 4
                     End If
-                    If iFormaZapl <> iPlatTerminDniOLD Then
-                        If iPlatTerminDniOLD <> -1 Then bNiepelnaRealizacja = True
-                        iPlatTerminDniOLD = iFormaZapl
+                    If iFormaZapl <> iFormaZaplOLD Then
+                        If iFormaZaplOLD <> -1 Then bRozneFormyPlatnosci = True
+                        iFormaZaplOLD = iFormaZapl
                     End If
                 End If
 
-                If oWiersz.Cells("dok_PodTyp").Value = 2 And (oWiersz.Cells("dok_PodTyp").Value = 2 Or oWiersz.Cells("dok_PodTyp").Value = 1) Then bNeedRepaStudio = True
+                If oWiersz.Cells("dok_PodTyp").Value = 2 And (oWiersz.Cells("dok_PodTyp").Value = 2 Or oWiersz.Cells("dok_PodTyp").Value = 1) Then bJestPodTyp2 = True
 
                 If Not IsDBNull(oWiersz.Cells("dok_PlatnikId").Value) AndAlso iPlatnikId <> oWiersz.Cells("dok_PlatnikId").Value Then
-                    If iPlatnikId <> -1 Then bNeedSub = True
+                    If iPlatnikId <> -1 Then bRozniKontrahenci = True
                     iPlatnikId = oWiersz.Cells("dok_PlatnikId").Value
                 End If
 
@@ -188,7 +186,7 @@ Partial Public Class Form1
                 ' compared nor taken.
                 If oWiersz.Cells("dok_Typ").Value <> 9 AndAlso oWiersz.Cells("dok_Typ").Value <> 12 AndAlso oWiersz.Cells("dok_Typ").Value <> 13 Then
                     If Not IsDBNull(oWiersz.Cells("dok_OdbiorcaId").Value) AndAlso iOdbiorcaId <> oWiersz.Cells("dok_OdbiorcaId").Value Then
-                        If iOdbiorcaId <> -1 Then bOdbiorcaKontrach = True
+                        If iOdbiorcaId <> -1 Then bRozniOdbiorcy = True
                         iOdbiorcaId = oWiersz.Cells("dok_OdbiorcaId").Value
                     End If
                 End If
@@ -200,10 +198,10 @@ Partial Public Class Form1
                     End If
                 End If
 
-                ' val starts empty, so the first row sets it without raising ValLicz.
-                If val <> oWiersz.Cells("dok_waluta").Value Then
-                    If Not String.IsNullOrEmpty(val) Then ValLicz = True
-                    val = oWiersz.Cells("dok_waluta").Value
+                ' sWaluta starts empty, so the first row sets it without raising bRozneWaluty.
+                If sWaluta <> oWiersz.Cells("dok_waluta").Value Then
+                    If Not String.IsNullOrEmpty(sWaluta) Then bRozneWaluty = True
+                    sWaluta = oWiersz.Cells("dok_waluta").Value
                 End If
 
                 ' Price basis is folded to 0 or 1, with any value of 1 or more counting as 1. If
@@ -214,7 +212,7 @@ Partial Public Class Form1
 
                 If CenyTypOLD <> CenyTyp Then
                     If CenyTypOLD <> -1 Then
-                        bNeedPrzeliczNaBrutto = True
+                        bRozneCenyTyp = True
                     End If
                     CenyTypOLD = CenyTyp
                 End If
@@ -266,33 +264,33 @@ Partial Public Class Form1
             Exit Sub
         End If
         ' Mixed currencies are realised through PLN.
-        If ValLicz Then val = "PLN"
+        If bRozneWaluty Then sWaluta = "PLN"
 
         ' These are the ids that create WZ, RW, MM, PZ and PW below. Those documents are always
         ' made in PLN.
         Select Case cmbM_rodzaj.WybraneId
             Case 5, 7, 8, 10, 12
-                val = "PLN"
+                sWaluta = "PLN"
         End Select
 
-        sZapZam &= NewLine(1) & "Realizacja dokumentów nastąpi w walucie: " & val & "<cr><c><b>Czy zrealizować/przekształcić powyższe dokumenty ?</b>"
+        sZapZam &= NewLine(1) & "Realizacja dokumentów nastąpi w walucie: " & sWaluta & "<cr><c><b>Czy zrealizować/przekształcić powyższe dokumenty ?</b>"
 
         ' No is the default button, so pressing Enter cancels.
         If FlexibleMessageBox.Show(sZapZam, "Pytanie ?", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.No Then Exit Sub
         sZapZam = ""
-        If bAnuluj And TypFiskalny Then sZapZam &= "Wśród zaznaczonych zamówień są zamówienia zrealizowane.<cr><cr>"
+        If bSaZrealizowane And bZrodloZamowienia Then sZapZam &= "Wśród zaznaczonych zamówień są zamówienia zrealizowane.<cr><cr>"
 
-        If bNeedSub Then sZapZam &= "Wśród zaznaczonych dokumentów są wybrani różni kontrahenci.<cr><cr>"
+        If bRozniKontrahenci Then sZapZam &= "Wśród zaznaczonych dokumentów są wybrani różni kontrahenci.<cr><cr>"
 
-        If bOdbiorcaKontrach Then sZapZam &= "Wśród zaznaczonych dokumentów są wybrani różni odbiorcy.<cr><cr>"
+        If bRozniOdbiorcy Then sZapZam &= "Wśród zaznaczonych dokumentów są wybrani różni odbiorcy.<cr><cr>"
 
-        If ValLicz Then sZapZam &= "Wśród zaznaczonych dokumentów są dokumenty w różnych walutach.<cr><c><b>Realizacja odbędzie się w przeliczeniu przez PLN.</b><cr><cr>"
+        If bRozneWaluty Then sZapZam &= "Wśród zaznaczonych dokumentów są dokumenty w różnych walutach.<cr><c><b>Realizacja odbędzie się w przeliczeniu przez PLN.</b><cr><cr>"
 
         If bRodzajOperacjiVat Then sZapZam &= "Wśród zaznaczonych dokumentów są dokumenty z różnymi transakcjami VAT.<cr><c><b>Realizacja odbędzie się w.g. transakcji domyślnej dla danego typu dokumentu.</b><cr><cr>"
 
-        If bNeedPrzeliczNaBrutto Then sZapZam &= "Wśród zaznaczonych dokumentów są dokumenty liczone w.g. cen netto i w.g. cen brutto.<cr><c>Realizacja odbędzie się w przeliczeniu w.g. cen: " & IIf(CenyTypOLD = 0, "brutto", "netto") & NewLine(1) & NewLine(1)
-        If bNeedParagonoPelnowartosciowa Then
-            If bNiepelnaRealizacja Then
+        If bRozneCenyTyp Then sZapZam &= "Wśród zaznaczonych dokumentów są dokumenty liczone w.g. cen netto i w.g. cen brutto.<cr><c>Realizacja odbędzie się w przeliczeniu w.g. cen: " & IIf(CenyTypOLD = 0, "brutto", "netto") & NewLine(1) & NewLine(1)
+        If bZrodloZK Then
+            If bRozneFormyPlatnosci Then
                 sZapZam &= "Wśród zaznaczonych dokumentów są dokumenty ZK z różnymi formami płatnośc.<cr><c><b>Realizacja odbędzie się w.g. domyślnej formy płatności dla danego kontrahenta.</b><cr><cr>"
             End If
         End If
@@ -305,9 +303,9 @@ Partial Public Class Form1
             ' warehouse-document id.
             Select Case cmbM_rodzaj_src.WybraneId
                 Case 1, 2, 3, 4, 5, 6, 11, 15, 16
-                    GetZamSql1 = "ob_DokHanId"
+                    KolumnaPozZrodla = "ob_DokHanId"
                 Case 7, 8, 9, 10, 12, 13, 14
-                    GetZamSql1 = "ob_DokMagId"
+                    KolumnaPozZrodla = "ob_DokMagId"
             End Select
 
 
@@ -342,7 +340,7 @@ Partial Public Class Form1
             ' the row's own id), and quantities are summed with ob_Znak so corrections reduce
             ' them. Documents of type 5, 6 and 14 are left out of the sums. Prices are rebuilt in
             ' the document currency. Example: gross 410.00 at rate 4.10 gives 100.00.
-            If bNeedRepaStudio Then
+            If bJestPodTyp2 Then
                 sZapytanie &= "SELECT *, CASE WHEN D.dok_Waluta='PLN' THEN w.cenaWaluta ELSE CASE WHEN D.dok_CenyTyp=0 THEN ROUND (W.cenaBrutto/D.dok_WalutaKurs,2) ELSE ROUND (W.cenaNetto/D.dok_WalutaKurs,2) END END As ob_CenaWaluta " & Environment.NewLine &
                               "FROM (SELECT K.ob_Id as ob_Id, P.ob_TowId, P.ob_TowRodzaj, P.ob_Rabat, K.ob_Ilosc AS ob_IloscJM, P.ob_Jm, P.ob_VatProc, P.ob_VatId, " & Environment.NewLine &
                               "      K.cenaMag As ob_CenaMag, K.cenaWaluta As CenaWaluta, IsNull(Z.ob_DokHanId,P.ob_DokHanId) As ob_DokHanId, IsNull(Z.ob_DokMagId,P.ob_DokMagId) As ob_DokMagId, P.ob_Znak, P.ob_Opis, K.CenaNetto, K.CenaBrutto " & Environment.NewLine &
@@ -350,10 +348,10 @@ Partial Public Class Form1
                               "             sum(ob_CenaBrutto) as cenaBrutto, sum(ob_CenaMag) as CenaMag, sum(ob_CenaWaluta) as CenaWaluta, sum(ob_WartMag) as ob_WartMag " & Environment.NewLine &
                               "            FROM dok_Pozycja INNER JOIN dbo.dok__dokument ON dok_id=ISNULL (ob_DokHanId,ob_DokMagId) WHERE dok_typ NOT IN (5,6,14) " & Environment.NewLine &
                               "            GROUP BY case when ob_DoId is NULL then ob_Id else ob_DoId END) as K JOIN dok_Pozycja as P on P.ob_Id = K.ob_Id LEFT JOIN dok_Pozycja as Z on Z.ob_Id = P.ob_DoId) as W " & Environment.NewLine &
-                              "LEFT JOIN dbo.dok__dokument D ON W." & GetZamSql1 & "=D.dok_Id WHERE " & GetZamSql1 & " IN (" & sDok2Zam & ")) as poz " & Environment.NewLine
+                              "LEFT JOIN dbo.dok__dokument D ON W." & KolumnaPozZrodla & "=D.dok_Id WHERE " & KolumnaPozZrodla & " IN (" & sDok2Zam & ")) as poz " & Environment.NewLine
             Else
                 sZapytanie &= "SELECT ob_Id, ob_TowId, ob_TowRodzaj, ob_Rabat, ob_Ilosc AS ob_IloscJM, ob_Jm, ob_VatProc, ob_VatId, ob_CenaWaluta, ob_DokHanId, ob_DokMagId, ob_Opis FROM dbo.dok_Pozycja) as poz" & Environment.NewLine &
-                              "LEFT JOIN dbo.dok__dokument D ON " & GetZamSql1 & "=D.dok_Id WHERE " & GetZamSql1 & " IN (" & sDok2Zam & ") "
+                              "LEFT JOIN dbo.dok__dokument D ON " & KolumnaPozZrodla & "=D.dok_Id WHERE " & KolumnaPozZrodla & " IN (" & sDok2Zam & ") "
             End If
             ' VInt4 controls how source lines are merged. 0 merges lines that match on goods,
             ' unit, description, price, discount and VAT, summing the quantity. 1 drops the Sum,
@@ -379,7 +377,7 @@ Partial Public Class Form1
                     sZapytanie = sZapytanie.Replace("ob_Rabat, ob_VatId,", "AVG (ob_Rabat) as ob_Rabat, ob_VatId,")
             End Select
 
-            If Not (sql_Select(Myconn.SqlConn, True, bFLgr, sZapytanie, "Błąd wczytania danych towarów i ilości na dokumentach", Nothing, 1500, Nothing)) Then Exit Sub
+            If Not (sql_Select(Myconn.SqlConn, True, dtPozTow, sZapytanie, "Błąd wczytania danych towarów i ilości na dokumentach", Nothing, 1500, Nothing)) Then Exit Sub
 
             'GENERUJEMY MM WSTĘPNY
 
@@ -412,12 +410,12 @@ Partial Public Class Form1
                     oDok.MagazynOdbiorczyId = MagId
 
                     ' A failed or cancelled MM is closed and the warehouse restored before leaving.
-                    If Not ZrealizujDokumentLaczac(oDok, bFLgr, sNrDok2Zam, UwagiDok, True, -1, val, sUwagi1, sOpisDok, -1, -1, -1, -1, False) Then oDok.Zamknij() : OSF.UstawMagazyn(actMag) : Exit Sub
+                    If Not ZrealizujDokumentLaczac(oDok, dtPozTow, sNrDok2Zam, UwagiDok, True, -1, sWaluta, sUwagi1, sOpisDok, -1, -1, -1, -1, False) Then oDok.Zamknij() : OSF.UstawMagazyn(actMag) : Exit Sub
 
                     ' The MM counts as saved only with an id, a positive number and a full number.
                     ' Otherwise the whole run stops before the target document is created.
                     If Not IsDBNull(oDok.Identyfikator) AndAlso Not IsDBNull(oDok.Numer) AndAlso Not IsDBNull(oDok.NumerPelny) AndAlso oDok.Numer > 0 AndAlso Not String.IsNullOrEmpty(oDok.NumerPelny.ToString) Then
-                        IDNrDocZR = oDok.Identyfikator
+                        MMWstepnyId = oDok.Identyfikator
                         sNrFlag = "Dokument MM wstępny, powiązany: " + oDok.NumerPelny + " z " + dt2str(oDok.DataWystawienia, Daty2StrEnum.Dt2StrPolska)
                         oDok.Zamknij()
                     Else
@@ -444,78 +442,78 @@ Partial Public Class Form1
             Try
 
                 ' SubiektTypDok -1 marks warehouse-only documents, which skip the currency setup.
-                ' GenNrRoz is the position column used later to read back this document's lines.
+                ' KolumnaPozDocelowa is the position column used later to read back this document's lines.
                 Select Case cmbM_rodzaj.WybraneId - 1
                     Case 0
                         oDok = OSF.DokManager().DodajFS()
                         SubiektTypDok = 2
-                        GenNrRoz = "ob_DokHanId"
+                        KolumnaPozDocelowa = "ob_DokHanId"
                     Case 1
                         oDok = OSF.DokManager().DodajRS()
                         SubiektTypDok = 4
-                        GenNrRoz = "ob_DokHanId"
+                        KolumnaPozDocelowa = "ob_DokHanId"
                     Case 2
                         oDok = OSF.DokManager().DodajPA()
                         SubiektTypDok = 21
-                        GenNrRoz = "ob_DokHanId"
+                        KolumnaPozDocelowa = "ob_DokHanId"
                         ' For PA, payment forms 1 and 3 are reset to 0 before being handed on.
-                        If iPlatTerminDniOLD = 1 Or iPlatTerminDniOLD = 3 Then iPlatTerminDniOLD = 0
+                        If iFormaZaplOLD = 1 Or iFormaZaplOLD = 3 Then iFormaZaplOLD = 0
                     Case 3
                         oDok = OSF.DokManager().DodajPAi()
                         SubiektTypDok = 21
-                        GenNrRoz = "ob_DokHanId"
+                        KolumnaPozDocelowa = "ob_DokHanId"
                     Case 4
                         oDok = OSF.DokManager().DodajWZ()
                         SubiektTypDok = -1
-                        GenNrRoz = "ob_DokMagId"
+                        KolumnaPozDocelowa = "ob_DokMagId"
                     Case 5
                         oDok = OSF.DokManager().DodajWZv()
                         SubiektTypDok = 11
-                        GenNrRoz = "ob_DokMagId"
+                        KolumnaPozDocelowa = "ob_DokMagId"
                     Case 6
                         oDok = OSF.DokManager().DodajRW()
                         SubiektTypDok = -1
-                        GenNrRoz = "ob_DokMagId"
+                        KolumnaPozDocelowa = "ob_DokMagId"
                     Case 7
                         oDok = OSF.DokManager().DodajMM()
                         SubiektTypDok = -1
-                        GenNrRoz = "ob_DokMagId"
+                        KolumnaPozDocelowa = "ob_DokMagId"
                     Case 8
                         oDok = OSF.DokManager().DodajFZ()
                         SubiektTypDok = 1
-                        GenNrRoz = "ob_DokHanId"
+                        KolumnaPozDocelowa = "ob_DokHanId"
                     Case 9
                         oDok = OSF.DokManager().DodajPZ()
                         SubiektTypDok = -1
-                        GenNrRoz = "ob_DokMagId"
+                        KolumnaPozDocelowa = "ob_DokMagId"
                     Case 10
                         oDok = OSF.DokManager().DodajPZv()
                         SubiektTypDok = 10
-                        GenNrRoz = "ob_DokMagId"
+                        KolumnaPozDocelowa = "ob_DokMagId"
                     Case 11
                         oDok = OSF.DokManager().DodajPW()
                         SubiektTypDok = -1
-                        GenNrRoz = "ob_DokMagId"
+                        KolumnaPozDocelowa = "ob_DokMagId"
                     Case 12
                         oDok = OSF.DokManager().DodajZD()
                         SubiektTypDok = 15
-                        GenNrRoz = "ob_DokHanId"
+                        KolumnaPozDocelowa = "ob_DokHanId"
                     Case 13
                         oDok = OSF.DokManager().DodajZK()
                         SubiektTypDok = 16
-                        GenNrRoz = "ob_DokHanId"
+                        KolumnaPozDocelowa = "ob_DokHanId"
                     Case 14
                         oDok = OSF.DokManager().DodajZKzal()
                         SubiektTypDok = 16
-                        GenNrRoz = "ob_DokHanId"
+                        KolumnaPozDocelowa = "ob_DokHanId"
                     Case 15
                         oDok = OSF.DokManager().DodajFM()
                         SubiektTypDok = 62
-                        GenNrRoz = "ob_DokHanId"
+                        KolumnaPozDocelowa = "ob_DokHanId"
                     Case 16
                         oDok = OSF.DokManager().DodajFSd()
                         SubiektTypDok = 2
-                        GenNrRoz = "ob_DokHanId"
+                        KolumnaPozDocelowa = "ob_DokHanId"
                         ' Example: "PA 1, PA 2" loses every "PA" and space and becomes "PA 1,2". A
                         ' result longer than 30 characters is replaced by a fixed text.
                         If cmbM_rodzaj_src.WybraneId = 5 Then
@@ -525,11 +523,11 @@ Partial Public Class Form1
                     Case 17
                         oDok = OSF.DokManager().DodajRR()
                         SubiektTypDok = 1
-                        GenNrRoz = "ob_DokHanId"
+                        KolumnaPozDocelowa = "ob_DokHanId"
                     Case 18
                         oDok = OSF.DokManager().DodajRZ()
                         SubiektTypDok = 3
-                        GenNrRoz = "ob_DokHanId"
+                        KolumnaPozDocelowa = "ob_DokHanId"
                     Case Else
                         blad("Brak takiego typu dokumentu....", Nothing, Nothing, Nothing)
                         Exit Sub
@@ -562,10 +560,10 @@ Partial Public Class Form1
 
                 ' A currency failure is only reported, and the document carries on without the
                 ' chosen currency.
-                If val <> "PLN" And Not SubiektTypDok = -1 Then
+                If sWaluta <> "PLN" And Not SubiektTypDok = -1 Then
                     Try
                         oDok.PobierzParametryKontrahenta()
-                        oDok.WalutaSymbol = val
+                        oDok.WalutaSymbol = sWaluta
                         oDok.PobierzKursWalutyWgParametrow()
                         oDok.KursCenyDataKursu = oDok.WalutaDataKursu
 
@@ -581,7 +579,7 @@ Partial Public Class Form1
                 End If
 
                 ' Success is judged by oDok.Identyfikator below, not by this call's result.
-                ZrealizujDokumentLaczac(oDok, bFLgr, sNrDok2Zam, UwagiDok, False, IDNrDocZR, val, sUwagi1, sOpisDok, iPlatTerminDniOLD, iPlatTerminDni, iKredytId, iKartaId, bNeedParagonoPelnowartosciowa AndAlso Not bNiepelnaRealizacja)
+                ZrealizujDokumentLaczac(oDok, dtPozTow, sNrDok2Zam, UwagiDok, False, MMWstepnyId, sWaluta, sUwagi1, sOpisDok, iFormaZaplOLD, iPlatTerminDni, iKredytId, iKartaId, bZrodloZK AndAlso Not bRozneFormyPlatnosci)
 
                 If Not IsDBNull(oDok.Identyfikator) Then
 
@@ -598,7 +596,7 @@ Partial Public Class Form1
                         Else
                             SubiektFlgIdGrupy = relacja_dok_typ_fl_grupy(oDok.Typ)
                         End If
-                        If (sql_Select(Myconn.SqlConn, True, BFLgr2, "SELECT * FROM dbo.fl__Flagi WHERE flg_IdGrupy=" & SubiektFlgIdGrupy.ToString & " AND flg_Text='" & str2sql(konf.VStr1) & "'", "Błąd sprawdzania flag dla dokumentu", Nothing, 1500, Nothing)) Then If BFLgr2.Rows.Count >= 1 Then bFlagaExist = True
+                        If (sql_Select(Myconn.SqlConn, True, dtFlaga, "SELECT * FROM dbo.fl__Flagi WHERE flg_IdGrupy=" & SubiektFlgIdGrupy.ToString & " AND flg_Text='" & str2sql(konf.VStr1) & "'", "Błąd sprawdzania flag dla dokumentu", Nothing, 1500, Nothing)) Then If dtFlaga.Rows.Count >= 1 Then bFlagaExist = True
                         If bFlagaExist Then
                             oDok.Zamknij()
                             oDok = OSF.DokManager().WczytajDokument(NumerID)
@@ -607,11 +605,6 @@ Partial Public Class Form1
                             oDok.Zapisz()
                         End If
                     End If
-
-                    dNumer = oDok.Identyfikator
-
-                    dataDoc = oDok.DataWystawienia
-                    dataDocNrPelny = oDok.NumerPelny
                 Else
                     NumerID = -1
                 End If
@@ -634,12 +627,12 @@ Partial Public Class Form1
 
             ' An MM issued earlier is not removed when the main document is not saved (NumerID -1,
             ' or still 0 after an error).
-            If NumerID <= 0 And IDNrDocZR > 0 Then blad("Anulowano zapis dokumentu głównego." & Environment.NewLine & Environment.NewLine & "UWAGA ! Wystawiono wcześniej dokument MM. Pomimo anulowania zapisu dokumentu głównego dokument MM pozostanie !!!", Nothing, Nothing, Nothing)
+            If NumerID <= 0 And MMWstepnyId > 0 Then blad("Anulowano zapis dokumentu głównego." & Environment.NewLine & Environment.NewLine & "UWAGA ! Wystawiono wcześniej dokument MM. Pomimo anulowania zapisu dokumentu głównego dokument MM pozostanie !!!", Nothing, Nothing, Nothing)
 
             ' Sources are marked only for order sources and only when the target document was
             ' saved. The reservation is released in its own save before the fulfilled status is
             ' saved.
-            If NumerID > 0 And TypFiskalny Then
+            If NumerID > 0 And bZrodloZamowienia Then
                 Try
                     If ch_OznaczZrealizowane.Checked Then
                         If ListaId.Count = 1 Then
@@ -651,20 +644,19 @@ Partial Public Class Form1
                             oDokZam.Zapisz()
                             dDataWyst = oDokZam.DataWystawienia
                             sNumer = oDokZam.NumerPelny
-                            iTyp = oDokZam.Typ
                             oDokZam.Zamknij()
                             If Marshal.IsComObject(oDokZam) Then Marshal.ReleaseComObject(oDokZam)
                             oDokZam = OSF.DokManager().WczytajDokument(NumerID)
                             DataPowRel = oDokZam.DataWystawienia
                             NrPelnyTmp = oDokZam.NumerPelny
-                            srctyp = oDokZam.Typ
+                            iTypDocelowy = oDokZam.Typ
                             oDokZam.Zamknij()
                             If Marshal.IsComObject(oDokZam) Then Marshal.ReleaseComObject(oDokZam)
                             ' With one source, the documents are linked by id, number and date.
                             ' For target types 2, 21 and 1 the target points to the order; for any
                             ' other type the order points to the target. Neither UPDATE overwrites
                             ' an existing dok_DoDokId.
-                            Select Case srctyp
+                            Select Case iTypDocelowy
                                 Case 2, 21, 1
                                     sql_Exec(Myconn.SqlConn, True, "UPDATE dbo.dok__dokument SET dok_DoDokId=" & ListaId(0).ToString & ", dok_DoDokNrPelny=" & str2sqlQuot(sNumer, False) & ", dok_DoDokDataWyst=" & dt2str(dDataWyst, Daty2StrEnum.Dt2StrSQL) & " WHERE dok_id=" & NumerID.ToString & " AND dok_DoDokId is NULL", "Błąd aktualizacji dokumentu powiązanego dla zamówień", Nothing, Nothing, 1500)
                                 Case Else
@@ -700,37 +692,37 @@ Partial Public Class Form1
                 ' negated quantity, grouped per item. HAVING keeps only what is still undelivered.
                 ' Example: ordered 10, delivered 7 gives 3; a line delivered in full or
                 ' over-delivered drops out. Source lines are joined on ob_DokHanId only, while the
-                ' new document uses GenNrRoz.
-                Select Case val
+                ' new document uses KolumnaPozDocelowa.
+                Select Case sWaluta
                     Case "PLN"
                         sZapytanie = "SELECT ob_TowId, SUM (ob_Ilosc) as ob_Ilosc, ob_Jm, avg (ob_Cena) as ob_Cena, avg (ob_Rabat) as ob_Rabat, max (ob_VatId) as ob_VatId, ob_Opis, ob_TowRodzaj FROM "
                         ' For goods lines the description is blanked so source and delivered lines
                         ' fall into one group. Only lines without ob_TowId keep their text.
                         sZapytanie &= "(SELECT ob_TowId, Sum (ob_Ilosc) as ob_ilosc, ob_Jm, avg (ob_CenaNetto) as ob_Cena, avg (ob_Rabat) as ob_Rabat, ob_VatId, CASE WHEN ob_TowId is NULL THEN ob_Opis ELSE '' END as ob_Opis, ob_TowRodzaj FROM dbo.dok_Pozycja INNER JOIN dok__dokument ON ob_DokHanId=dok_Id WHERE ob_DokHanId IN (" & sDok2Zam & ") "
                         sZapytanie &= "GROUP BY ob_TowId, ob_Jm, ob_Opis, ob_CenaNetto, ob_Rabat, ob_VatId, ob_TowRodzaj "
-                        sZapytanie &= "UNION ALL SELECT ob_TowId, -1*Sum (ob_Ilosc) as ob_ilosc, ob_Jm, avg (ob_CenaNetto) as ob_Cena, avg (ob_Rabat) as ob_Rabat, ob_VatId, CASE WHEN ob_TowId is NULL THEN ob_Opis ELSE '' END as ob_Opis, ob_TowRodzaj FROM dbo.dok_Pozycja INNER JOIN dok__dokument ON " & GenNrRoz & "=dok_Id WHERE " & GenNrRoz & " IN (" & NumerID.ToString & ") "
+                        sZapytanie &= "UNION ALL SELECT ob_TowId, -1*Sum (ob_Ilosc) as ob_ilosc, ob_Jm, avg (ob_CenaNetto) as ob_Cena, avg (ob_Rabat) as ob_Rabat, ob_VatId, CASE WHEN ob_TowId is NULL THEN ob_Opis ELSE '' END as ob_Opis, ob_TowRodzaj FROM dbo.dok_Pozycja INNER JOIN dok__dokument ON " & KolumnaPozDocelowa & "=dok_Id WHERE " & KolumnaPozDocelowa & " IN (" & NumerID.ToString & ") "
                         sZapytanie &= "GROUP BY ob_TowId, ob_Jm, ob_Opis, ob_CenaNetto, ob_Rabat, ob_VatId, ob_TowRodzaj) as zam GROUP BY ob_TowId, ob_Jm, ob_Opis, ob_VatId, ob_TowRodzaj HAVING SUM (ob_ilosc)>0"
 
                     Case Else
                         sZapytanie = "SELECT ob_TowId, SUM (ob_Ilosc) as ob_Ilosc, ob_Jm, avg (ob_Cena) as ob_Cena, avg (ob_Rabat) as ob_Rabat, max (ob_VatId) as ob_VatId, ob_Opis, ob_TowRodzaj FROM "
                         sZapytanie &= "(SELECT ob_TowId, Sum (ob_Ilosc) as ob_ilosc, ob_Jm, avg (ob_CenaWaluta) as ob_Cena, avg (ob_Rabat) as ob_Rabat, ob_VatId, CASE WHEN ob_TowId is NULL THEN ob_Opis ELSE '' END as ob_Opis, ob_TowRodzaj FROM dbo.dok_Pozycja INNER JOIN dok__dokument ON ob_DokHanId=dok_Id WHERE ob_DokHanId IN (" & sDok2Zam & ") "
                         sZapytanie &= "GROUP BY ob_TowId, ob_Jm, ob_Opis, ob_CenaNetto, ob_Rabat, ob_VatId, ob_TowRodzaj "
-                        sZapytanie &= "UNION ALL SELECT ob_TowId, -1*Sum (ob_Ilosc) as ob_ilosc, ob_Jm, avg (ob_CenaWaluta) as ob_Cena, avg (ob_Rabat) as ob_Rabat, ob_VatId, CASE WHEN ob_TowId is NULL THEN ob_Opis ELSE '' END as ob_Opis, ob_TowRodzaj FROM dbo.dok_Pozycja INNER JOIN dok__dokument ON " & GenNrRoz & "=dok_Id WHERE " & GenNrRoz & " IN (" & NumerID.ToString & ") "
+                        sZapytanie &= "UNION ALL SELECT ob_TowId, -1*Sum (ob_Ilosc) as ob_ilosc, ob_Jm, avg (ob_CenaWaluta) as ob_Cena, avg (ob_Rabat) as ob_Rabat, ob_VatId, CASE WHEN ob_TowId is NULL THEN ob_Opis ELSE '' END as ob_Opis, ob_TowRodzaj FROM dbo.dok_Pozycja INNER JOIN dok__dokument ON " & KolumnaPozDocelowa & "=dok_Id WHERE " & KolumnaPozDocelowa & " IN (" & NumerID.ToString & ") "
                         sZapytanie &= "GROUP BY ob_TowId, ob_Jm, ob_Opis, ob_CenaNetto, ob_Rabat, ob_VatId, ob_TowRodzaj) as zam GROUP BY ob_TowId, ob_Jm, ob_Opis, ob_VatId, ob_TowRodzaj HAVING SUM (ob_ilosc)>0"
                 End Select
 
 
-                ' bsql1Pelnil is True only when the query succeeded and returned rows.
-                bsql1 = sql_Select(Myconn.SqlConn, True, bFL2, sZapytanie, "Błąd odczytu danych do zamówienia różnicowego", Nothing, 1500, Nothing)
-                bsql1Pelnil = False
+                ' bJestRoznica is True only when the query succeeded and returned rows.
+                bOdczytOk = sql_Select(Myconn.SqlConn, True, dtPozRoznicowe, sZapytanie, "Błąd odczytu danych do zamówienia różnicowego", Nothing, 1500, Nothing)
+                bJestRoznica = False
 
-                If bsql1 Then If bFL2.Rows.Count > 0 Then bsql1Pelnil = True
+                If bOdczytOk Then If dtPozRoznicowe.Rows.Count > 0 Then bJestRoznica = True
 
                 BringToFront()
                 Activate()
 
 
-                If bsql1Pelnil Then
+                If bJestRoznica Then
                     MeTopMost(Me)
                     If MsgBox("Zamówienia nie zostały zrealizowane całkowicie!" & Environment.NewLine &
                               "Czy utworzyć zamówienie różnicowe ?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "Pytanie") = MsgBoxResult.Yes Then
@@ -745,14 +737,14 @@ Partial Public Class Form1
 
                             ' With VBool8 one difference order is made for the whole remainder, with
                             ' the number and date of the newest source order (by date, number and id).
-                            If konf.VBool8 AndAlso sql_Select(Myconn.SqlConn, True, bZamNowy, "SELECT * from dbo.dok__dokument WHERE dok_id IN (" & sDok2Zam & ") ORDER BY dok_DataWyst DESC, dok_Nr DESC, dok_Id DESC", "Błąd odczytu zamówień do różnicowych", Nothing, 1500, Nothing) Then
+                            If konf.VBool8 AndAlso sql_Select(Myconn.SqlConn, True, dtZamowienia, "SELECT * from dbo.dok__dokument WHERE dok_id IN (" & sDok2Zam & ") ORDER BY dok_DataWyst DESC, dok_Nr DESC, dok_Id DESC", "Błąd odczytu zamówień do różnicowych", Nothing, 1500, Nothing) Then
 
-                                For i = 0 To bZamNowy.Rows.Count - 1
+                                For i = 0 To dtZamowienia.Rows.Count - 1
                                     ' The difference order takes the number and date of the current row's order.
-                                    iOldGenRoz = bZamNowy.Rows(i)("dok_Id") : iOldGenRozMm = bZamNowy.Rows(i)("dok_Nr") : dOldGenRozMm = bZamNowy.Rows(i)("dok_DataWyst")
+                                    iZamZrodloId = dtZamowienia.Rows(i)("dok_Id") : iZamZrodloNr = dtZamowienia.Rows(i)("dok_Nr") : dZamZrodloData = dtZamowienia.Rows(i)("dok_DataWyst")
                                     If cmbM_rodzaj_src.WybraneId = 1 Then
                                         ' ZKzal is used only when every ticked order had PodTyp 1.
-                                        If Not bZaliczki And oTypPod = 1 Then
+                                        If Not bRoznePodTypy And iPodTyp = 1 Then
                                             oDok = OSF.DokManager().DodajZKzal()
                                         Else
                                             oDok = OSF.DokManager().DodajZK()
@@ -765,10 +757,10 @@ Partial Public Class Form1
 
                                     If iPlatnikId > 0 Then oDok.KontrahentId = iPlatnikId
 
-                                    If val <> "PLN" Then
+                                    If sWaluta <> "PLN" Then
                                         Try
                                             oDok.PobierzParametryKontrahenta()
-                                            oDok.WalutaSymbol = val
+                                            oDok.WalutaSymbol = sWaluta
                                             oDok.PobierzKursWalutyWgParametrow()
                                         Catch ex As Exception
                                             blad("<c>Wystąpił błąd podczas automatycznego pobierania kursów waluty.", ex, Nothing, Nothing)
@@ -778,16 +770,16 @@ Partial Public Class Form1
                                     ' once by Przelicz afterwards.
                                     oDok.AutoPrzeliczanie = False
 
-                                    For Each oRow In bFL2.Rows
+                                    For Each oRow In dtPozRoznicowe.Rows
                                         If IsDBNull(oRow("ob_towid")) Then
                                             oPoz = oDok.Pozycje.DodajUslugeJednorazowa()
                                             If Not IsDBNull(oRow("ob_Opis")) Then
                                                 ' The one-off service text is split on LF. The first
                                                 ' part becomes the name; the second becomes the
                                                 ' description only when there are exactly two parts.
-                                                oNazewnik = oRow("ob_Opis").ToString.Split(vbLf)
-                                                If oNazewnik.Length >= 1 Then oPoz.UslJednNazwa = oNazewnik(0)
-                                                If oNazewnik.Length = 2 Then oPoz.Opis = oNazewnik(1)
+                                                CzesciOpisu = oRow("ob_Opis").ToString.Split(vbLf)
+                                                If CzesciOpisu.Length >= 1 Then oPoz.UslJednNazwa = CzesciOpisu(0)
+                                                If CzesciOpisu.Length = 2 Then oPoz.Opis = CzesciOpisu(1)
                                             Else
                                                 oPoz.UslJednNazwa = ""
                                             End If
@@ -819,33 +811,33 @@ Partial Public Class Form1
                                             bSymul = True
                                         End Try
 
-                                        LenKol1 = ""
-                                        If konf.VBool8 And iOldGenRoz > 0 Then
+                                        sNrRozszerzenie = ""
+                                        If konf.VBool8 And iZamZrodloId > 0 Then
                                             sZapytanie = "SELECT TOP 1 A.dok_id, A.dok_Typ, A.dok_PodTyp, A.dok_MagId, A.dok_Nr, UPPER (A.Dok_NrRoz) as Dok_NrRoz, A.dok_NrPelny, A.dok_DataWyst " & vbCrLf &
                                            "FROM dbo.dok__Dokument A INNER JOIN dbo.dok__dokument B ON (A.dok_Nr=B.dok_Nr AND A.dok_MagId=B.dok_MagId AND Year (A.dok_DataWyst)=Year (B.dok_DataWyst)) " & vbCrLf &
-                                           "WHERE A.dok_Typ=16 AND LEN(ISNULL (A.dok_NrRoz,''))=1 AND B.dok_Id=" & iOldGenRoz.ToString & " ORDER BY dok_NrRoz DESC"
-                                            If sql_Select(Myconn.SqlConn, True, ZamNoweSub, sZapytanie, "Błąd sprawdzania numerów rozszerzeń zamówień", Nothing, 1500, Nothing) Then
-                                                If ZamNoweSub.Rows.Count > 0 Then
-                                                    LenKol1 = ZamNoweSub.Rows(0)("dok_NrRoz")
+                                           "WHERE A.dok_Typ=16 AND LEN(ISNULL (A.dok_NrRoz,''))=1 AND B.dok_Id=" & iZamZrodloId.ToString & " ORDER BY dok_NrRoz DESC"
+                                            If sql_Select(Myconn.SqlConn, True, dtRozszerzenia, sZapytanie, "Błąd sprawdzania numerów rozszerzeń zamówień", Nothing, 1500, Nothing) Then
+                                                If dtRozszerzenia.Rows.Count > 0 Then
+                                                    sNrRozszerzenie = dtRozszerzenia.Rows(0)("dok_NrRoz")
                                                     ' The next extension letter follows the highest
                                                     ' single-letter extension found, e.g. "B" (66)
                                                     ' becomes "C". "Z" (90) is the last one; after it
                                                     ' the extension is left empty. If none is found the
                                                     ' extension is "A".
-                                                    If Asc(LenKol1) < 90 Then
-                                                        LenKol1 = Chr(Asc(LenKol1) + 1)
+                                                    If Asc(sNrRozszerzenie) < 90 Then
+                                                        sNrRozszerzenie = Chr(Asc(sNrRozszerzenie) + 1)
                                                     Else
-                                                        LenKol1 = ""
+                                                        sNrRozszerzenie = ""
                                                     End If
                                                 Else
-                                                    LenKol1 = "A"
+                                                    sNrRozszerzenie = "A"
                                                 End If
                                             End If
 
-                                            If LenKol1.Trim.Length > 0 Then
-                                                oDok.NumerRozszerzenie = LenKol1
-                                                oDok.Numer = iOldGenRozMm
-                                                oDok.DataWystawienia = dOldGenRozMm
+                                            If sNrRozszerzenie.Trim.Length > 0 Then
+                                                oDok.NumerRozszerzenie = sNrRozszerzenie
+                                                oDok.Numer = iZamZrodloNr
+                                                oDok.DataWystawienia = dZamZrodloData
                                             Else
                                                 oDok.Numer = Nothing
                                             End If
@@ -886,7 +878,7 @@ Partial Public Class Form1
                                 Next
                             Else
                                 If cmbM_rodzaj_src.WybraneId = 1 Then
-                                    If Not bZaliczki And oTypPod = 1 Then
+                                    If Not bRoznePodTypy And iPodTyp = 1 Then
                                         oDok = OSF.DokManager().DodajZKzal()
                                     Else
                                         oDok = OSF.DokManager().DodajZK()
@@ -899,23 +891,23 @@ Partial Public Class Form1
 
                                 If iPlatnikId > 0 Then oDok.KontrahentId = iPlatnikId
 
-                                If val <> "PLN" Then
+                                If sWaluta <> "PLN" Then
                                     Try
                                         oDok.PobierzParametryKontrahenta()
-                                        oDok.WalutaSymbol = val
+                                        oDok.WalutaSymbol = sWaluta
                                         oDok.PobierzKursWalutyWgParametrow()
                                     Catch ex As Exception
                                         blad("<c>Wystąpił błąd podczas automatycznego pobierania kursów waluty.", ex, Nothing, Nothing)
                                     End Try
                                 End If
                                 oDok.AutoPrzeliczanie = False
-                                For Each oRow In bFL2.Rows
+                                For Each oRow In dtPozRoznicowe.Rows
                                     If IsDBNull(oRow("ob_towid")) Then
                                         oPoz = oDok.Pozycje.DodajUslugeJednorazowa()
                                         If Not IsDBNull(oRow("ob_Opis")) Then
-                                            oNazewnik = oRow("ob_Opis").ToString.Split(vbLf)
-                                            If oNazewnik.Length >= 1 Then oPoz.UslJednNazwa = oNazewnik(0)
-                                            If oNazewnik.Length = 2 Then oPoz.Opis = oNazewnik(1)
+                                            CzesciOpisu = oRow("ob_Opis").ToString.Split(vbLf)
+                                            If CzesciOpisu.Length >= 1 Then oPoz.UslJednNazwa = CzesciOpisu(0)
+                                            If CzesciOpisu.Length = 2 Then oPoz.Opis = CzesciOpisu(1)
                                         Else
                                             oPoz.UslJednNazwa = ""
                                         End If
@@ -987,7 +979,7 @@ Partial Public Class Form1
             Else
                 SubiektFlgIdGrupy = relacja_dok_typ_fl_grupy(iTypTmp)
             End If
-            If (sql_Select(Myconn.SqlConn, True, BFLgr2, "SELECT * FROM dbo.fl__Flagi WHERE flg_IdGrupy=" & SubiektFlgIdGrupy.ToString & " AND flg_Text='" & str2sql(konf.VStr1) & "'", "Błąd sprawdzania flag dla dokumentu", Nothing, 1500, Nothing)) Then If BFLgr2.Rows.Count >= 1 Then bFlagaExist = True
+            If (sql_Select(Myconn.SqlConn, True, dtFlaga, "SELECT * FROM dbo.fl__Flagi WHERE flg_IdGrupy=" & SubiektFlgIdGrupy.ToString & " AND flg_Text='" & str2sql(konf.VStr1) & "'", "Błąd sprawdzania flag dla dokumentu", Nothing, 1500, Nothing)) Then If dtFlaga.Rows.Count >= 1 Then bFlagaExist = True
 
             ' Sources are flagged only when a document was saved and flagging is configured. The
             ' comment lists the MM, target and difference orders, cut to 1000 characters.
@@ -1020,7 +1012,7 @@ Partial Public Class Form1
 
 
             ' The grid is reloaded after a save, or after the auto-tick of a single selected row.
-            If NumerID > 0 Or GenRozSub Then
+            If NumerID > 0 Or bAutoZaznaczono Then
 
 
                 ReloadZamowienia(False, True)
