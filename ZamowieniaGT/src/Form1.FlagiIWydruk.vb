@@ -60,9 +60,9 @@ Partial Public Class Form1
     Friend Sub load_flagi_combo()
 
         If konf.VBool5 Then
-            Dim t_type As Integer
-            Dim g_id As Integer
-            Dim zeruj As Boolean = True
+            Dim typDokSrc As Integer
+            Dim idGrupyFlag As Integer
+            Dim dodawanieOK As Boolean = True
 
             cmbM_flaga.Czysc()
             ' 1999999999 is the id of the catch-all "any flag" entry. It sits first, ahead of the
@@ -71,23 +71,23 @@ Partial Public Class Form1
 
             If cmbM_rodzaj_src.WybraneId > 0 Then
                 ' WybraneId is 1-based, so id 1 reads src_dok_typ(0).
-                t_type = src_dok_typ(cmbM_rodzaj_src.WybraneId - 1)
-                If t_type > 21 Then
-                    g_id = -1
+                typDokSrc = src_dok_typ(cmbM_rodzaj_src.WybraneId - 1)
+                If typDokSrc > 21 Then
+                    idGrupyFlag = -1
                 Else
-                    g_id = relacja_dok_typ_fl_grupy(t_type)
+                    idGrupyFlag = relacja_dok_typ_fl_grupy(typDokSrc)
                 End If
 
                 ' The flag list depends on the chosen source kind. Kinds whose type code is above
                 ' 21 query group -1, and kinds at or below 21 take their group from
                 ' relacja_dok_typ_fl_grupy. If nothing is chosen (WybraneId 0), only the catch-all
                 ' entry is added.
-                If sql_Select(Myconn.SqlConn, True, DtFlagi, "SELECT flg_id, flg_Numer, flg_IdGrupy, flg_Text FROM dbo.fl__Flagi WHERE flg_IdGrupy=" & g_id.ToString & " ORDER BY flg_Text", "Bład odczytu danych falg", Nothing, 1500, Nothing) Then
+                If sql_Select(Myconn.SqlConn, True, DtFlagi, "SELECT flg_id, flg_Numer, flg_IdGrupy, flg_Text FROM dbo.fl__Flagi WHERE flg_IdGrupy=" & idGrupyFlag.ToString & " ORDER BY flg_Text", "Bład odczytu danych falg", Nothing, 1500, Nothing) Then
                     For Each row As DataRow In DtFlagi.Rows
-                        ' Once Dodaj returns False, zeruj stays False and the remaining rows are
+                        ' Once Dodaj returns False, dodawanieOK stays False and the remaining rows are
                         ' skipped. The icon index is flg_Numer Mod 100, so flag number 205 uses
                         ' FlagaImage(5). FlagaImage(100) is never picked here.
-                        If zeruj Then zeruj = cmbM_flaga.Dodaj(row.Item("flg_Text"), row.Item("flg_id"), False, FlagaImage(row.Item("flg_Numer") Mod 100))
+                        If dodawanieOK Then dodawanieOK = cmbM_flaga.Dodaj(row.Item("flg_Text"), row.Item("flg_id"), False, FlagaImage(row.Item("flg_Numer") Mod 100))
                     Next
                 End If
             End If
@@ -157,12 +157,12 @@ Partial Public Class Form1
         Dim i As Integer
         Dim ramka As Rectangle
 
-        Dim F201 As Bitmap = BitmapFromResource("ZamowieniaGT.flagi.bmp")
-        Dim S201 As Bitmap = BitmapFromResource("ZamowieniaGT.statusy.bmp")
-        Dim R201 As Bitmap = BitmapFromResource("ZamowieniaGT.sgt_dokZKRez.bmp")
+        Dim PasekFlag As Bitmap = BitmapFromResource("ZamowieniaGT.flagi.bmp")
+        Dim PasekStatusow As Bitmap = BitmapFromResource("ZamowieniaGT.statusy.bmp")
+        Dim PasekRezerwacji As Bitmap = BitmapFromResource("ZamowieniaGT.sgt_dokZKRez.bmp")
 
 
-        If F201 IsNot Nothing Then
+        If PasekFlag IsNot Nothing Then
             ' Slot 0 is a plain white 20x15 image, used for flag number 0 or any multiple of 100.
             FlagaImage(0) = New Bitmap(20, 15)
             Dim t As Graphics = Graphics.FromImage(FlagaImage(0))
@@ -174,31 +174,31 @@ Partial Public Class Form1
                 ' Flag i is cut from x = i*20 of the strip, so flag 3 comes from x 60..79. The
                 ' first 20 pixels of the strip are never used.
                 ramka = New Rectangle(i * 20, 0, 20, 15)
-                t.DrawImage(F201, 0, 0, ramka, GraphicsUnit.Pixel)
+                t.DrawImage(PasekFlag, 0, 0, ramka, GraphicsUnit.Pixel)
                 t.Dispose()
             Next
         End If
 
-        If R201 IsNot Nothing Then
+        If PasekRezerwacji IsNot Nothing Then
             ' Magenta becomes transparent before slicing, so both 15x15 reservation icons inherit
             ' it.
-            R201.MakeTransparent(Color.Magenta)
+            PasekRezerwacji.MakeTransparent(Color.Magenta)
             For i = 0 To 1
                 RezerwacjaImage(i) = New Bitmap(15, 15)
                 Dim r As Graphics = Graphics.FromImage(RezerwacjaImage(i))
                 ramka = New Rectangle(i * 15, 0, 15, 15)
-                r.DrawImage(R201, 0, 0, ramka, GraphicsUnit.Pixel)
+                r.DrawImage(PasekRezerwacji, 0, 0, ramka, GraphicsUnit.Pixel)
                 r.Dispose()
             Next
         End If
 
-        If S201 IsNot Nothing Then
+        If PasekStatusow IsNot Nothing Then
             For i = 0 To 10
                 StatusImage(i) = New Bitmap(15, 15)
                 Dim s As Graphics = Graphics.FromImage(StatusImage(i))
                 ' Status i is cut from x = i*15, so status 10 comes from x 150..164.
                 ramka = New Rectangle(i * 15, 0, 15, 15)
-                s.DrawImage(S201, 0, 0, ramka, GraphicsUnit.Pixel)
+                s.DrawImage(PasekStatusow, 0, 0, ramka, GraphicsUnit.Pixel)
                 s.Dispose()
             Next
         End If

@@ -2,20 +2,16 @@ Imports System.Data.SqlClient
 Imports System.Threading
 Imports Wspolne_RALSAZA.ConfigDB_NonCOM
 Imports ZamowieniaGT.Form1
-Imports IERT = InsERT
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
-
-#Region "Zmienne kontrolek i menu"
-#End Region
 
 #Region "modyfikacja zamówień g"
     ''' <summary>
     ''' Adds goods twid to oDok and drops any extra positions added with it. Returns the new
     ''' position, or Nothing when the goods are missing, the query fails or an exception occurs.
     ''' </summary>
-    Private Function DodajTowarDokBEZPowiazany(ByRef oDok As IERT.SuDokument, twid As Integer, myConn As SqlClient.SqlConnection) As IERT.SuPozycja
+    Private Function DodajTowarDokBEZPowiazany(ByRef oDok As InsERT.SuDokument, twid As Integer, myConn As SqlClient.SqlConnection) As InsERT.SuPozycja
         DodajTowarDokBEZPowiazany = Nothing
         Dim tab As New DataTable
         Try
@@ -37,7 +33,7 @@ Partial Public Class Form1
                     ' and 6 after removes positions 6 and 5, keeping 4. Items are indexed from 1.
                     While PozLiczbaP + 1 < PozLiczbaPO 'cała nowododana ilość pozycji jest shiftem - powiązane opakownia zbiorowe
                         DodajTowarDokBEZPowiazany = oDok.Pozycje.Item(PozLiczbaPO)
-                        DirectCast(DodajTowarDokBEZPowiazany, IERT.SuPozycja).Usun()
+                        DodajTowarDokBEZPowiazany.Usun()
                         PozLiczbaPO = oDok.Pozycje.Liczba
                         ' The result is reset to the position right after the old ones, which is
                         ' the goods item just added, so the caller never gets a removed position.
@@ -251,10 +247,10 @@ Partial Public Class Form1
             cmbM_rodzaj.WybierzOpcjeID(1)
         End If
 
-        Dim blokadadrukowania As Boolean
+        Dim bTenSamPodmiot As Boolean
         ' Saved category and flag filters are restored only when the registry entry "Pdm" matches
         ' the current company name.
-        blokadadrukowania = (String.Compare(RegPath.ReadRegConfigKey("Pdm", ""), Myconn.GTNazwaPodmiotu) = 0)
+        bTenSamPodmiot = (String.Compare(RegPath.ReadRegConfigKey("Pdm", ""), Myconn.GTNazwaPodmiotu) = 0)
 
         ' Warehouses with a profile row for this user are left out of both pickers.
         wynik = Wspolne_RALSAZA.sql_Select(Myconn.SqlConn, True, DtMagazyn, "SELECT mag_Id, mag_Symbol +' - '+mag_Nazwa as mag_nazwa FROM dbo.sl_magazyn WHERE mag_Status=1 AND (NOT EXISTS (SELECT * FROM sl_magazynprofil WHERE pf_idObiektu = mag_id AND pf_idUzytkownika=" & Myconn.GTUserId.ToString & ")) ORDER BY mag_Symbol", "Błąd odczytu danych magazynów", Nothing, 1500, Nothing)
@@ -265,7 +261,7 @@ Partial Public Class Form1
         End If
         cmbM_kategoria.Czysc()
         cmbM_kategoria.Dodaj(DtKategoria, "kat_id", "kat_Nazwa", -2)
-        If blokadadrukowania Then
+        If bTenSamPodmiot Then
             UstawWpisZRejestru(cmbM_kategoria, "Kategoria", -1)
         Else
             cmbM_kategoria.WybierzDowolny()
@@ -295,7 +291,7 @@ Partial Public Class Form1
                 UstawWpisZRejestru(cmbM_status, "Status", 1)
                 UstawWpisZRejestru(cmbM_terminowe, "Terminowosc", -1)
                 UstawWpisZRejestru(cmbM_Rezerwacja, "Rezerwacja", -1)
-                If blokadadrukowania AndAlso konf.VBool5 Then
+                If bTenSamPodmiot AndAlso konf.VBool5 Then
                     UstawWpisZRejestru(cmbM_flaga, "Flaga", -1)
                 End If
 

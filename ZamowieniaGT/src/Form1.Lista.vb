@@ -13,15 +13,15 @@ Partial Public Class Form1
         If Me.PrgInit Then
 
             ' WybraneId is 1-based against src_dok_typ, so an id of 0 would index -1 and throw.
-            Dim flwgrupa As Integer = src_dok_typ(Me.cmbM_rodzaj_src.WybraneId - 1) 'Rodzaj dok zrodlowego
+            Dim typDokSrc As Integer = src_dok_typ(Me.cmbM_rodzaj_src.WybraneId - 1) 'Rodzaj dok zrodlowego
 
             Dim idGrupyFlag As Integer
             ' relacja_dok_typ_fl_grupy is looked up only for types up to 21. Higher types put -1
             ' into the flag-group join and into the flag filters below.
-            If flwgrupa > 21 Then
+            If typDokSrc > 21 Then
                 idGrupyFlag = -1
             Else
-                idGrupyFlag = relacja_dok_typ_fl_grupy(flwgrupa)
+                idGrupyFlag = relacja_dok_typ_fl_grupy(typDokSrc)
             End If
 
             Dim SortColumnName As String = ""
@@ -155,7 +155,7 @@ Partial Public Class Form1
                 End Select
             End If
 
-            ' This reuses the src_dok_typ lookup behind flwgrupa, so the type filter and the flag
+            ' This reuses the src_dok_typ lookup behind typDokSrc, so the type filter and the flag
             ' group always refer to the same type.
             s = s & " And V.dok_typ=" & src_dok_typ(Me.cmbM_rodzaj_src.WybraneId - 1).ToString
 

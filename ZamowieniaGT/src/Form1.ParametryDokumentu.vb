@@ -3,11 +3,6 @@ Imports InsERT
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-#Region "Struktury"
-
-
-#End Region
-
 #Region "Globalne dane"
     ''' <summary>
     ''' Builds the setup for one document kind. With Zrodlowy = False, RodzajDokumentu is already a

@@ -18,7 +18,7 @@ Partial Public Class Form1
                                       ByVal DokParDst As ParametryDokumentu, ByVal DokParSrc As ParametryDokumentu, ByVal MMWstepny As Boolean, _
                                       ByRef WynikDokOK As Boolean, ByVal ZKZrealizowane As Boolean) As String
         Dim bladPrzep As String = ""
-        Dim oDpZrodlo As SuPozycja
+        Dim oPozDst As SuPozycja
         Dim KursDokument, JednostkiDokument As Decimal
         Dim KursTemp As sKursWaluty
 
@@ -120,7 +120,7 @@ Partial Public Class Form1
                         End If
                     End If
                 Catch ex As Exception
-                    bladPrzep = "Błąd skopiowania rodzaju transakcji VAT" & ex.Message.ToString
+                    bladPrzep = "Błąd skopiowania rodzaju transakcji VAT" & ex.Message
                 End Try
             End If
 
@@ -151,16 +151,16 @@ Partial Public Class Form1
 
                 tmpLp = CInt(row.Lp)
                 If row.UslugaJednorazowa Then
-                    oDpZrodlo = oDokDst.Pozycje.DodajUslugeJednorazowa()
-                    If Not IsDBNull(row.UslJednNazwa) Then oDpZrodlo.UslJednNazwa = row.UslJednNazwa
-                    If Not IsDBNull(row.UslJednPKWiU) Then oDpZrodlo.UslJednPKWiU = row.UslJednPKWiU
+                    oPozDst = oDokDst.Pozycje.DodajUslugeJednorazowa()
+                    If Not IsDBNull(row.UslJednNazwa) Then oPozDst.UslJednNazwa = row.UslJednNazwa
+                    If Not IsDBNull(row.UslJednPKWiU) Then oPozDst.UslJednPKWiU = row.UslJednPKWiU
                 Else
-                    oDpZrodlo = DodajTowarDokBEZPowiazany(oDokDst, CInt(row.TowarId), Myconn.SqlConn)
+                    oPozDst = DodajTowarDokBEZPowiazany(oDokDst, CInt(row.TowarId), Myconn.SqlConn)
                 End If
-                If oDpZrodlo Is Nothing Then Throw New Exception("~Błąd dodania pozycji " & tmpLp.ToString & " na nowym dokumencie")
-                If Not IsDBNull(row.Opis) AndAlso Not String.IsNullOrEmpty(CStr(row.Opis)) Then oDpZrodlo.Opis = row.Opis
-                If Not IsDBNull(row.Jm) Then oDpZrodlo.Jm = row.Jm
-                If Not IsDBNull(row.IloscJm) Then oDpZrodlo.IloscJm = row.IloscJm
+                If oPozDst Is Nothing Then Throw New Exception("~Błąd dodania pozycji " & tmpLp.ToString & " na nowym dokumencie")
+                If Not IsDBNull(row.Opis) AndAlso Not String.IsNullOrEmpty(CStr(row.Opis)) Then oPozDst.Opis = row.Opis
+                If Not IsDBNull(row.Jm) Then oPozDst.Jm = row.Jm
+                If Not IsDBNull(row.IloscJm) Then oPozDst.IloscJm = row.IloscJm
 
                 If WalCenaBrutto = 0 Then ' jak mają być ceny netto 
                     If Not IsDBNull(row.CenaNettoPrzedRabatem) AndAlso Not IsDBNull(row.CenaNettoPoRabacie) Then
@@ -172,38 +172,38 @@ Partial Public Class Form1
                             ' the price the destination assigned. RabatProcent is copied only when
                             ' WCenaDokDst is below 2.
                             If DokParDst.WCenaDokDst = -1 Then
-                                oDpZrodlo.CenaNettoPrzedRabatem = If(KursDokument <> 1 OrElse JednostkiDokument <> 1,
+                                oPozDst.CenaNettoPrzedRabatem = If(KursDokument <> 1 OrElse JednostkiDokument <> 1,
                                                                         Math.Round(row.CenaNettoPoRabacie * KursDokument / JednostkiDokument, 2),
                                                                         row.CenaNettoPoRabacie)
                             End If
                         Else
                             If DokParDst.WCenaDokDst = -1 Then
-                                oDpZrodlo.CenaNettoPrzedRabatem = If(KursDokument <> 1 OrElse JednostkiDokument <> 1,
+                                oPozDst.CenaNettoPrzedRabatem = If(KursDokument <> 1 OrElse JednostkiDokument <> 1,
                                                                         Math.Round(row.CenaNettoPrzedRabatem * KursDokument / JednostkiDokument, 2),
                                                                         row.CenaNettoPrzedRabatem)
                             End If
-                            If Not IsDBNull(row.RabatProcent) AndAlso DokParDst.WCenaDokDst < 2 Then oDpZrodlo.RabatProcent = row.RabatProcent
+                            If Not IsDBNull(row.RabatProcent) AndAlso DokParDst.WCenaDokDst < 2 Then oPozDst.RabatProcent = row.RabatProcent
                         End If
                     End If
                 Else
                     If Not IsDBNull(row.CenaBruttoPrzedRabatem) Then
                         If DokParDst.WCenaDokDst = -1 Then
-                            oDpZrodlo.CenaBruttoPrzedRabatem = If(KursDokument <> 1 OrElse JednostkiDokument <> 1,
+                            oPozDst.CenaBruttoPrzedRabatem = If(KursDokument <> 1 OrElse JednostkiDokument <> 1,
                                                                     Math.Round(row.CenaBruttoPrzedRabatem * KursDokument / JednostkiDokument, 2),
                                                                     row.CenaBruttoPrzedRabatem)
                         End If
-                        If Not IsDBNull(row.RabatProcent) AndAlso DokParDst.WCenaDokDst < 2 Then oDpZrodlo.RabatProcent = row.RabatProcent
+                        If Not IsDBNull(row.RabatProcent) AndAlso DokParDst.WCenaDokDst < 2 Then oPozDst.RabatProcent = row.RabatProcent
                     End If
                 End If
 
                 'Ustawianie stawki VAT
                 If Not DokumMagWewnPLN(DokParDst.DokTyp, DokParDst.DokPTyp) AndAlso Not MMWstepny Then
                     If Not IsDBNull(row.VatId) AndAlso
-                       Not IsDBNull(oDpZrodlo.VatId) Then
+                       Not IsDBNull(oPozDst.VatId) Then
                         ' Packaging items keep the VAT rate the destination gave them. Other items
                         ' take the source rate only when it differs.
-                        If oDpZrodlo.TowarRodzaj <> TowarRodzajEnum.gtaTowarRodzajOpakowanie AndAlso oDpZrodlo.VatId <> row.VatId Then
-                            oDpZrodlo.VatId = row.VatId
+                        If oPozDst.TowarRodzaj <> TowarRodzajEnum.gtaTowarRodzajOpakowanie AndAlso oPozDst.VatId <> row.VatId Then
+                            oPozDst.VatId = row.VatId
                         End If
                     End If
                 End If
@@ -212,7 +212,7 @@ Partial Public Class Form1
                 ' Runs after the copy above, so a configured VAT id overrides every item,
                 ' including packaging and internal documents.
                 If DokParDst.ZmienPozVATId > 0 Then
-                    If Not IsDBNull(oDpZrodlo.VatId) Then oDpZrodlo.VatId = DokParDst.ZmienPozVATId
+                    If Not IsDBNull(oPozDst.VatId) Then oPozDst.VatId = DokParDst.ZmienPozVATId
                 End If
 
             Next
@@ -439,7 +439,7 @@ Partial Public Class Form1
                                     oDokDst.StatusDokumentu = SubiektDokumentStatusEnum.gtaSubiektDokumentStatusOdlozony
                             End Select
                         Else
-                            Throw New Exception("~Błąd zapisu symulacji dokumentu." & ex.Message.ToString)
+                            Throw New Exception("~Błąd zapisu symulacji dokumentu." & ex.Message)
                         End If
                     End Try
                     ' The number is cleared after the test save and before the real Zapisz.
@@ -527,7 +527,7 @@ Partial Public Class Form1
         Catch ex As Exception
             ' A "~" in a message marks text raised in this function. It changes the flag passed to
             ' blad_opis and is stripped before returning.
-            bladPrzep = blad_opis("Błąd przetwarzania dokumentu: ", ex, Nothing, Nothing, (Not ex.Message.ToString.Contains("~")), True)
+            bladPrzep = blad_opis("Błąd przetwarzania dokumentu: ", ex, Nothing, Nothing, (Not ex.Message.Contains("~")), True)
             bladPrzep = bladPrzep.Replace("~", "")
             WynikDokOK = False
         End Try

@@ -95,14 +95,13 @@ Partial Public Class Form1
 
                         ' Here True is read as success. Only then is the transfer number read, and
                         ' False aborts the whole conversion.
-                        Dim CzyBlad2 As Boolean = True
+                        Dim WynikMMOK As Boolean = True
                         PrzerobDokument = PrzepiszDokument(oDokSrc,
                                                            WKhId, WOdbId, WAdresDostaId, DokParDst, DokParSrc,
-                                                           True, CzyBlad2, False)
+                                                           True, WynikMMOK, False)
 
-                        If CzyBlad2 AndAlso Not IsDBNull(oDokDst.Identyfikator) AndAlso Not IsDBNull(oDokDst.NumerPelny) Then
+                        If WynikMMOK AndAlso Not IsDBNull(oDokDst.Identyfikator) AndAlso Not IsDBNull(oDokDst.NumerPelny) Then
                             NumerMM = oDokDst.NumerPelny.ToString
-                            Dim oDokDstId As Integer = oDokDst.Identyfikator
                         End If
 
                         ' Each COM document is closed and released as soon as it is done with.
@@ -115,7 +114,7 @@ Partial Public Class Form1
 
                         End Try
 
-                        If Not CzyBlad2 Then Throw New Exception((If(PrzerobDokument.Contains("Anulowano"), "~", "")) & PrzerobDokument) 'Dalej nie ma już co robić
+                        If Not WynikMMOK Then Throw New Exception((If(PrzerobDokument.Contains("Anulowano"), "~", "")) & PrzerobDokument) 'Dalej nie ma już co robić
                         ' The leading space lets the caller append this text straight after its
                         ' own.
                         If Not String.IsNullOrEmpty(PrzerobDokument) Then PrzerobDokument = " " & PrzerobDokument 'Na końcu zostawiamy końcówkę tekstową
@@ -139,12 +138,12 @@ Partial Public Class Form1
                     oDokDst.MagazynNadawczyId = MagIdSrc
                 End If
 
-                Dim CzyBlad3 As Boolean = True
+                Dim WynikDokOK As Boolean = True
                 Dim NumerDokumentuDst As String = ""
                 PrzerobDokument = PrzepiszDokument(oDokSrc,
                                                    WKhId, WOdbId, WAdresDostaId, DokParDst, DokParSrc,
-                                    False, CzyBlad3, ZKZrealizowane)
-                If CzyBlad3 AndAlso Not IsDBNull(oDokDst.Identyfikator) AndAlso Not IsDBNull(oDokDst.NumerPelny) Then
+                                    False, WynikDokOK, ZKZrealizowane)
+                If WynikDokOK AndAlso Not IsDBNull(oDokDst.Identyfikator) AndAlso Not IsDBNull(oDokDst.NumerPelny) Then
                     NumerDokumentuDst = oDokDst.NumerPelny.ToString
                     DokIdDst = oDokDst.Identyfikator
                     DoDokDataWystDst = oDokDst.DataWystawienia
@@ -168,7 +167,7 @@ Partial Public Class Form1
                 ' DokIdDst stays 0 unless the new document's id was read, so no link is written
                 ' for a failed save.
                 If DokParSrc.DokTyp = 16 AndAlso DokIdDst > 0 AndAlso DokIdSrc > 0 Then 'Dok. źródłowy - ZK
-                    If CzyBlad3 Then
+                    If WynikDokOK Then
                         'Pod spodem zapamiętanie dokumentu ZK z dokumentu powstałego "na zamówienie" 
                         Dim SQLDoDok As String
                         ' For types 2 and 21 the new document points back to the order. For any
@@ -192,7 +191,7 @@ Partial Public Class Form1
                     End If
                 End If
 
-                If CzyBlad3 Then fmLogRes.f("OK (" & NumerDokumentuDst & ")") 'Wyświetlamy wyst. Windowsa, jeżeli np. kalkulacja marży albo wydruk zły
+                If WynikDokOK Then fmLogRes.f("OK (" & NumerDokumentuDst & ")") 'Wyświetlamy wyst. Windowsa, jeżeli np. kalkulacja marży albo wydruk zły
 
                 ' Printing runs when a printer, template and copy count are given, or when a
                 ' fiscal printer is set, or when the print dialog is requested without editing.

@@ -247,14 +247,14 @@ Partial Public Class Form1
                             oDok.PlatnoscPrzelewKwota = 0
                             oDok.PlatnoscRatyKwota = 0
                             oDok.PlatnoscGotowkaKwota = 0
-                            If KartaId > 0 Then oDok.PlatnoscKartaId = CInt(KartaId)
+                            If KartaId > 0 Then oDok.PlatnoscKartaId = KartaId
                         Case 3
                             oDok.PlatnoscKartaKwota = 0
                             oDok.PlatnoscKredytKwota = 0
                             oDok.PlatnoscPrzelewKwota = 0
                             oDok.PlatnoscRatyKwota = oDok.KwotaDoZaplaty
                             oDok.PlatnoscGotowkaKwota = 0
-                            If KredytId > 0 Then oDok.PlatnoscRatyId = CInt(KredytId)
+                            If KredytId > 0 Then oDok.PlatnoscRatyId = KredytId
                         Case 4
                             oDok.PlatnoscKartaKwota = 0
                             oDok.PlatnoscKredytKwota = 0

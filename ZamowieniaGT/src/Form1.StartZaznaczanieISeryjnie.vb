@@ -288,10 +288,9 @@ Partial Public Class Form1
     End Function
 
     Private Sub check_program_version()
-        ' The error message gives this threshold as version 1.57. Older databases stop the
-        ' program here.
-        If Myconn.GTWersja < 5700 Then
-            blad("Zbyt stara wersja Subiekta GT. Minimalna wymagana wersja to 1.57", Nothing, Nothing, Nothing)
+        ' Databases older than GTWersjaMin (TxWersjaMin in the message) stop the program here.
+        If Myconn.GTWersja < GTWersjaMin Then
+            blad("Zbyt stara wersja Subiekta GT. Minimalna wymagana wersja to " & TxWersjaMin, Nothing, Nothing, Nothing)
             ZamknijSQL(Myconn.SqlConn)
             Application.DoEvents()
             End
@@ -420,19 +419,19 @@ Partial Public Class Form1
     ''' <summary>
     ''' Returns -1 when the symbol is not found or the query fails.
     ''' </summary>
-    Private Function VatIdProcenet(StawkaVATSymbol As String) As Integer
+    Private Function VatIdZeSymbolu(StawkaVATSymbol As String) As Integer
         Dim VatId As Integer = -1
         If Not sql_Select_Value(Myconn.SqlConn, True, VatId, "SELECT vat_id FROM dbo.sl_StawkaVAT WHERE vat_Symbol=" & str2sqlQuot(StawkaVATSymbol, False), "vat_id", "Błąd sprawdzania stawki VAT", Nothing, 1500) Then
             VatId = -1
         End If
-        VatIdProcenet = VatId
+        VatIdZeSymbolu = VatId
     End Function
 
     Private Sub ZrealizujSeryjnie(Optional ByVal DokumentDocelowy As Integer = -1, Optional ByVal VATDocelowySymbol As String = "")
         Dim wybrano As Boolean = False
-        Dim cv As ParametryDokumentu  ' Dokument Źródłowy
-        Dim cd As ParametryDokumentu  ' Dokument Docelowy
-        Dim MagDst As Integer
+        Dim DokParSrc As ParametryDokumentu  ' Dokument Źródłowy
+        Dim DokParDst As ParametryDokumentu  ' Dokument Docelowy
+        Dim MagIdSrc As Integer
         Dim DokSrcId As Integer
 
         ' WatekTrwa blocks a second batch while one is running. It is reset at the end of this
@@ -455,8 +454,8 @@ Partial Public Class Form1
 
         If wybrano Then
 
-            Dim OMagDst = OSF.MagazynId
-            Dim MMmag As Integer = cmbM_MagDst.WybraneId
+            Dim MagIdPoczatkowy = OSF.MagazynId
+            Dim MagIdDst As Integer = cmbM_MagDst.WybraneId
             Dim genMM = ch_genMM.Checked AndAlso ch_genMM.Enabled AndAlso ch_genMM.Visible
 
             Dim UwagiDodaj As Boolean
@@ -470,15 +469,15 @@ Partial Public Class Form1
                     .DokParamSrc = PodajParametryDokumentu(cmbM_rodzaj_src.WybraneId - 1, True)
                     .fm_RealizacjaSeryjna_Load(Nothing, Nothing)
                     .bt_realizuj_Click(Nothing, Nothing)
-                    cv = .DokParamSrc
-                    cd = .DokParamDst
+                    DokParSrc = .DokParamSrc
+                    DokParDst = .DokParamDst
                     .Close() : .Dispose()
                 End With
 
                 ' In this mode price kind and category are reset to -1 and the print prompt
                 ' after saving is forced on.
-                cd.RodzajCeny = -1 : cd.WKategoriaId = -1
-                cd.PytajOknoDrukujPoZapisie = True
+                DokParDst.RodzajCeny = -1 : DokParDst.WKategoriaId = -1
+                DokParDst.PytajOknoDrukujPoZapisie = True
 
             Else
 
@@ -492,8 +491,8 @@ Partial Public Class Form1
                     ' restore and list reload below still run.
                     wybrano = .Wynik >= 0
 
-                    cv = .DokParamSrc
-                    cd = .DokParamDst
+                    DokParSrc = .DokParamSrc
+                    DokParDst = .DokParamDst
 
                     .Close() : .Dispose()
                 End With
@@ -503,22 +502,22 @@ Partial Public Class Form1
             ' The VAT override applies only when a symbol is given; an unknown symbol yields
             ' -1.
             If Not String.IsNullOrEmpty(VATDocelowySymbol) Then
-                cd.ZmienPozVATId = VatIdProcenet(VATDocelowySymbol)
+                DokParDst.ZmienPozVATId = VatIdZeSymbolu(VATDocelowySymbol)
             End If
 
 
             ' Remarks are added only for source documents of type 16 and only when the
             ' checkbox is ticked.
-            UwagiDodaj = cv.DokTyp = 16 AndAlso ch_OznaczZrealizowane.Checked
+            UwagiDodaj = DokParSrc.DokTyp = 16 AndAlso ch_OznaczZrealizowane.Checked
 
             If wybrano Then
 
                 WatekTrwa = True
                 fmLogRes.PgStart(True, True, Me, False, True)
-                fmLogRes.f("Tworzę dokumenty: " & cd.Mnemonik & " Na magazynie: " & cmbM_MagDst.WybranaNazwa & NewLine(1) & NewLine(1))
+                fmLogRes.f("Tworzę dokumenty: " & DokParDst.Mnemonik & " Na magazynie: " & cmbM_MagDst.WybranaNazwa & NewLine(1) & NewLine(1))
 
                 ' Errors are caught per row and logged; the loop goes on with the next document
-                ' unless "Przerwij realizację po wystąpieniu błędu" (cd.WBladPrzerwij) ends it. If
+                ' unless "Przerwij realizację po wystąpieniu błędu" (DokParDst.WBladPrzerwij) ends it. If
                 ' the failure comes before the number is read, the message shows an empty number.
                 For Each dgvr As DataGridViewRow In DGVdane.Rows
                     Dim txt As String
@@ -529,19 +528,19 @@ Partial Public Class Form1
 
                         ' A row is processed only when it is ticked and has a number, a
                         ' positive warehouse and a positive document id. Its own warehouse is
-                        ' passed on as MagDst.
+                        ' passed on as MagIdSrc.
                         If Not IsDBNull(dgvr.Cells("wybrany").Value) AndAlso CBool(dgvr.Cells("wybrany").Value) AndAlso Not IsDBNull(dgvr.Cells("dok_NrPelny").Value) AndAlso (dgvr.Cells("dok_NrPelny").Value IsNot Nothing) AndAlso Not IsDBNull(dgvr.Cells("dok_Magid").Value) AndAlso (dgvr.Cells("dok_Magid").Value > 0) AndAlso Not IsDBNull(dgvr.Cells("dok_id").Value) AndAlso (dgvr.Cells("dok_id").Value > 0) Then
                             DokSrcNrPelny = CType(dgvr.Cells("dok_NrPelny").Value, String)
                             DokSrcId = CInt(dgvr.Cells("dok_id").Value)
 
-                            MagDst = CInt(dgvr.Cells("dok_Magid").Value)
+                            MagIdSrc = CInt(dgvr.Cells("dok_Magid").Value)
 
                             fmLogRes.f(DokSrcNrPelny & "......=> ")
-                            Dim z As Boolean = False
-                            txt = PrzerobDokument(cv, cd, genMM, MMmag, MagDst, DokSrcId, z, UwagiDodaj)
+                            Dim CzyBlad As Boolean = False
+                            txt = PrzerobDokument(DokParSrc, DokParDst, genMM, MagIdDst, MagIdSrc, DokSrcId, CzyBlad, UwagiDodaj)
 
                             fmLogRes.f(txt & NewLine(1))
-                            If z AndAlso cd.WBladPrzerwij Then fmLogRes.f(NewLine(1) & " !!! PRZERWANO" & NewLine(1)) : wybrano = False : Exit For
+                            If CzyBlad AndAlso DokParDst.WBladPrzerwij Then fmLogRes.f(NewLine(1) & " !!! PRZERWANO" & NewLine(1)) : wybrano = False : Exit For
 
                         End If
 
@@ -567,7 +566,7 @@ Partial Public Class Form1
             End If
             ' Restores the Sfera warehouse read before the batch, so processing does not leave
             ' a different warehouse active.
-            OSF.UstawMagazyn(OMagDst)
+            OSF.UstawMagazyn(MagIdPoczatkowy)
 
         Else
 

@@ -27,23 +27,21 @@ Partial Public Class Form1
 
 
     Private Sub dane_cell_change(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles DGVdane.CellFormatting
-        Dim cl As New DataGridViewImageCell
-
         If e.ColumnIndex = DGVdane.Columns.Item("flw").Index Then
-            Dim ntt As String = Nothing
+            Dim TekstPodpowiedzi As String = Nothing
             If DGVdane.Rows(e.RowIndex).Cells("flg_Numer").Value IsNot DBNull.Value AndAlso DGVdane.Rows(e.RowIndex).Cells("flg_Numer").Value > 0 Then
                 ' The flag number is reduced with Mod 100 before indexing FlagaImage, so flag 105
                 ' shows the same image as flag 5. A non-empty comment replaces the flag's own text
                 ' in the tooltip.
                 e.Value = FlagaImage(DGVdane.Rows(e.RowIndex).Cells("flg_Numer").Value Mod 100)
-                ntt = DGVdane.Rows(e.RowIndex).Cells("flg_Text").Value.ToString.Trim
+                TekstPodpowiedzi = DGVdane.Rows(e.RowIndex).Cells("flg_Text").Value.ToString.Trim
                 If DGVdane.Rows(e.RowIndex).Cells("flg_Komentarz").Value IsNot DBNull.Value AndAlso Not String.IsNullOrEmpty(DGVdane.Rows(e.RowIndex).Cells("flg_Komentarz").Value) Then
-                    ntt = DGVdane.Rows(e.RowIndex).Cells("flg_Komentarz").Value.ToString.Trim
+                    TekstPodpowiedzi = DGVdane.Rows(e.RowIndex).Cells("flg_Komentarz").Value.ToString.Trim
                 End If
             End If
-            ' The tooltip is set even when there is no flag, so ntt being Nothing clears any
+            ' The tooltip is set even when there is no flag, so TekstPodpowiedzi being Nothing clears any
             ' tooltip left from an earlier value in that cell.
-            DGVdane.Rows(e.RowIndex).Cells(e.ColumnIndex).ToolTipText = ntt
+            DGVdane.Rows(e.RowIndex).Cells(e.ColumnIndex).ToolTipText = TekstPodpowiedzi
         End If
 
         If e.ColumnIndex = Me.DGVdane.Columns.Item("status").Index Then
@@ -205,23 +203,22 @@ Partial Public Class Form1
     End Sub
     Private Sub KonfiguracjaToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles KonfiguracjaToolStripMenuItem.Click
         Dim f As New fm_konfiguracja
-        Dim pp As Boolean = konf.VBool9
-        Dim foblacc As Boolean
-        Dim fuer_zmienione As Boolean
+        Dim bZmianaMagSrc As Boolean
+        Dim bZmianaFlagi As Boolean
 
         f.ShowDialog()
-        fuer_zmienione = f.ZmianaFlagi
-        foblacc = f.ZmianaMagSrc
+        bZmianaFlagi = f.ZmianaFlagi
+        bZmianaMagSrc = f.ZmianaMagSrc
         f.Dispose()
 
         ' The source warehouse list is rebuilt only when the settings dialog reports a change. A
         ' flag change reloads the flag combo before the full data reload, so the new flags are in
         ' place when rows are drawn.
-        If foblacc Then
+        If bZmianaMagSrc Then
             InitMagSrc()
         End If
 
-        If fuer_zmienione Then
+        If bZmianaFlagi Then
             load_flagi_combo()
             ReloadZamowienia(True, True)
         End If
@@ -243,17 +240,17 @@ Partial Public Class Form1
 
         NowaWersja.Init(Reg_Proj_Update_Url, Reg_Proj_XML, 1, True, PomocToolStripMenuItem, Nothing, pic_nowaWersja, Nothing, MinWersjaUprawenien, Reg_Proj_Wersja_Int, "Subiekt", Nothing)
 
-        Dim dd As Integer
+        Dim RodzajOkresu As Integer
         ' Only stored periods 0 to 7 and 11 to 12 are kept. Anything else, such as 9 or -1, falls
         ' back to 7, which is also the default when the key is missing.
-        dd = RegPath.ReadRegConfigKey("OkresDokumentow", 7)
-        If dd > 7 OrElse dd < 0 Then
-            If dd < 11 OrElse dd > 12 Then
-                dd = 7
+        RodzajOkresu = RegPath.ReadRegConfigKey("OkresDokumentow", 7)
+        If RodzajOkresu > 7 OrElse RodzajOkresu < 0 Then
+            If RodzajOkresu < 11 OrElse RodzajOkresu > 12 Then
+                RodzajOkresu = 7
             End If
         End If
 
-        GTOkres.Init(Me.lk_Okres, dd)
+        GTOkres.Init(Me.lk_Okres, RodzajOkresu)
         GTOkres.DodajUruchomienieProceduryPoZmianieDaty(Sub() PoZmianieParametrow())
 
         Me.cmbM_status.Init(Me.lk_Status, True, "(dowolny)", False, "(brak)", False)

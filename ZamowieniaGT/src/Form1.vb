@@ -31,9 +31,6 @@ Partial Public Class Form1
     Friend WithEvents pic_nowaWersja As System.Windows.Forms.PictureBox
     Friend WithEvents bt_ZrealizujSeryjnie As System.Windows.Forms.Button
     Friend WithEvents MnuPoprawDok As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents bt_TORNENIAWz As System.Windows.Forms.Button
-    Friend WithEvents bt_TORNENIAFs As System.Windows.Forms.Button
-    Friend WithEvents bt_TORNENIAPa As System.Windows.Forms.Button
 
     Public Const Reg_Proj As String = "Zamówienia GT - Przekształcanie dokumentów"
     Public Const Reg_Proj_XML As String = "Zamówienia_GT"
