@@ -25,7 +25,7 @@ Partial Public Class Form1
         ZrealizujSeryjnie(5, "")
     End Sub
 
-    Private Sub dgv_dok_CellClick(sender As Object, e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles DGVdane.CellMouseClick
+    Private Sub DGVdane_CellMouseClick(sender As Object, e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles DGVdane.CellMouseClick
         If PrgInit AndAlso e.RowIndex >= 0 Then
             ' Only clicks in column 0 change the selection. Header clicks (RowIndex -1) and clicks
             ' before PrgInit is set are ignored.
@@ -259,7 +259,7 @@ Partial Public Class Form1
         Public FlagaTyp As Integer = -1 'struktura flag
         Public Mnemonik As String = ""
         Public RealizacjaPLN As Boolean = False 'czi mozna zrealizowaś  ewaluta na PLN
-        Public FiskalizcjaDostepna As Boolean = False 'czy  laczenie paragonów
+        Public FiskalizacjaDostepna As Boolean = False 'czy dokument można fiskalizować (lista drukarek fiskalnych)
         Public RodzajCeny As Integer = -1 'domyślny rodzaj ceny
         Public WCenaDokDst As Integer = -1 'wymagania dla ceny dok. docel.
         Public WKhId As Integer = -1  'wymagania dla odbiorcy (ktora strona pytac)

@@ -329,7 +329,7 @@ Partial Public Class Form1
         If Not PrgInit Then Exit Sub
         ReloadZamowienia(False, True)
     End Sub
-    Private Sub PoZmianieParametrow_cmb_mg_realiz()
+    Private Sub PoZmianieParametrow_MagDst()
         If Not PrgInit Then Exit Sub
         ustaw_znacznik_gen_mm()
     End Sub

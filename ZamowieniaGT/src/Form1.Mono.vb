@@ -27,7 +27,7 @@ Partial Public Class Form1
     End Sub
 
     ' Kliknięcie (i Spacja) w polu wyboru kolumny Zaznacz: Mono po CellMouseClick, który już odwrócił wartość
-    ' (dgv_dok_CellClick), przełącza jeszcze edytowaną wartość komórki i zatwierdza ją przy następnym kliknięciu
+    ' (DGVdane_CellMouseClick), przełącza jeszcze edytowaną wartość komórki i zatwierdza ją przy następnym kliknięciu
     ' albo zmianie wiersza, cofając zaznaczenie. Ta edycja jest porzucana, jak na .NET wartość zmienia raz.
     Private Sub DGVdane_BezEdycjiZaznacz(sender As Object, e As DataGridViewCellEventArgs) Handles DGVdane.CellContentClick
         If e.RowIndex < 0 OrElse Not TypeOf DGVdane.Rows(e.RowIndex).Cells(e.ColumnIndex) Is DataGridViewCheckBoxCell Then Exit Sub

@@ -36,7 +36,7 @@ Partial Public Class Form1
                     Parametry.Mnemonik = "ZW"
                     Parametry.WzorzecTyp = 105
                     Parametry.FlagaTyp = 7
-                    Parametry.FiskalizcjaDostepna = False
+                    Parametry.FiskalizacjaDostepna = False
                     Parametry.TypyPolaWlasnego = New List(Of Integer) From {-31, -46}
                     Parametry.RealizacjaPLN = True
                     Parametry.RodzajCeny = 1
@@ -61,7 +61,7 @@ Partial Public Class Form1
                 Parametry.Mnemonik = "FS"
                 Parametry.WzorzecTyp = 101
                 Parametry.FlagaTyp = 4
-                Parametry.FiskalizcjaDostepna = True
+                Parametry.FiskalizacjaDostepna = True
                 Parametry.TypyPolaWlasnego = New List(Of Integer) From {-2, -32, -135, -33, -34}
             Case 1 'RS
                 Parametry.DokTyp = 4
@@ -69,7 +69,7 @@ Partial Public Class Form1
                 Parametry.Mnemonik = "RS"
                 Parametry.FlagaTyp = 4
                 Parametry.WzorzecTyp = 102
-                Parametry.FiskalizcjaDostepna = True
+                Parametry.FiskalizacjaDostepna = True
                 Parametry.TypyPolaWlasnego = New List(Of Integer) From {-28}
             Case 2 'PA
                 Parametry.DokTyp = 21
@@ -78,7 +78,7 @@ Partial Public Class Form1
                 Parametry.WzorzecTyp = 103
                 Parametry.FlagaTyp = 6
                 Parametry.JestKontrahent = False
-                Parametry.FiskalizcjaDostepna = True
+                Parametry.FiskalizacjaDostepna = True
                 Parametry.TypyPolaWlasnego = New List(Of Integer) From {-9, -16}
                 Parametry.RodzajCeny = 1
             Case 3 'PAi
@@ -89,7 +89,7 @@ Partial Public Class Form1
                 Parametry.Mnemonik = "PAi"
                 Parametry.FlagaTyp = 6
                 Parametry.WzorzecTyp = 104
-                Parametry.FiskalizcjaDostepna = True
+                Parametry.FiskalizacjaDostepna = True
                 Parametry.TypyPolaWlasnego = New List(Of Integer) From {-9, -16}
                 Parametry.RodzajCeny = 1
             Case 4 'WZ
@@ -197,7 +197,7 @@ Partial Public Class Form1
                 Parametry.Mnemonik = "FM"
                 Parametry.WzorzecTyp = 185
                 Parametry.FlagaTyp = 4
-                Parametry.FiskalizcjaDostepna = True
+                Parametry.FiskalizacjaDostepna = True
                 Parametry.TypyPolaWlasnego = New List(Of Integer) From {-135}
             Case 16 'FSd
                 Parametry.DokTyp = 2

@@ -404,7 +404,7 @@ Partial Public Class Form1
         CMnu_Zaznacz.Show(lk, 0, lk.Height)
     End Sub
 
-    Private Sub dgv_dok_DblClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DGVdane.CellMouseDoubleClick
+    Private Sub DGVdane_CellMouseDoubleClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DGVdane.CellMouseDoubleClick
         ' Ignored before initialisation ends and for header cells, where the index is -1.
         ' Otherwise it inverts the selected rows.
         If Not PrgInit OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return

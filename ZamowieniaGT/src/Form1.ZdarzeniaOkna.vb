@@ -21,12 +21,12 @@ Partial Public Class Form1
             TipShowUni(Me.DGVdane, ToolTip1, "OK", True, 1.5D)
         End If
     End Sub
-    Private Sub PokażDokumentToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles MnuPokazDok.Click
+    Private Sub MnuPokazDok_Click(sender As Object, e As EventArgs) Handles MnuPokazDok.Click
         pokaz_dokument(True)
     End Sub
 
 
-    Private Sub dane_cell_change(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles DGVdane.CellFormatting
+    Private Sub DGVdane_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles DGVdane.CellFormatting
         If e.ColumnIndex = DGVdane.Columns.Item("flw").Index Then
             Dim TekstPodpowiedzi As String = Nothing
             If DGVdane.Rows(e.RowIndex).Cells("flg_Numer").Value IsNot DBNull.Value AndAlso DGVdane.Rows(e.RowIndex).Cells("flg_Numer").Value > 0 Then
@@ -71,7 +71,7 @@ Partial Public Class Form1
     ''' KeyData must match exactly, so F3, F4 and F5 with Shift or Ctrl do nothing here. Space is
     ''' tested by KeyCode and also fires with modifiers held.
     ''' </summary>
-    Private Sub dane_CellContentClick(sender As Object, e As KeyEventArgs) Handles DGVdane.KeyDown
+    Private Sub DGVdane_KeyDown(sender As Object, e As KeyEventArgs) Handles DGVdane.KeyDown
         If e.KeyData = Keys.F3 Then
             pokaz_dokument(True)
         End If
@@ -86,7 +86,7 @@ Partial Public Class Form1
         End If
 
     End Sub
-    Private Sub From1_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub Form1_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyData = Keys.F8 Then
             left_filtr_on()
         End If
@@ -129,7 +129,7 @@ Partial Public Class Form1
             If Not fnd Then TipShowUni(tx_left_filtr, ToolTip1, "Nie znaleziono", True, 1.5D)
         End If
     End Sub
-    Private Sub bt_left_filtr_Click(sender As Object, e As EventArgs) Handles bt_left_filtr_cancel.Click
+    Private Sub bt_left_filtr_cancel_Click(sender As Object, e As EventArgs) Handles bt_left_filtr_cancel.Click
         Me.tx_left_filtr.Text = ""
         Me.left_filtr_f8 = ""
         Me.Panel_F8.Visible = False
@@ -269,7 +269,7 @@ Partial Public Class Form1
         Me.cmbM_kategoria.DodajUruchomienieProceduryPoZmianieWyboru(Sub() PoZmianieParametrow())
 
         Me.cmbM_MagDst.Init(Me.lk_MagDst, False, "(dowolny)", False, "(brak)", False)
-        Me.cmbM_MagDst.DodajUruchomienieProceduryPoZmianieWyboru(Sub() PoZmianieParametrow_cmb_mg_realiz())
+        Me.cmbM_MagDst.DodajUruchomienieProceduryPoZmianieWyboru(Sub() PoZmianieParametrow_MagDst())
 
         Me.cmbM_flaga.Init(Me.lk_flaga, True, "(dowolna)", True, "(brak)", False)
         Me.cmbM_flaga.DodajUruchomienieProceduryPoZmianieWyboru(Sub() PoZmianieParametrow())
@@ -393,7 +393,7 @@ Partial Public Class Form1
         ReloadZamowienia(True, True)
 
     End Sub
-    Private Sub Form1_Close(sender As Object, e As EventArgs) Handles Me.FormClosed
+    Private Sub Form1_FormClosed(sender As Object, e As EventArgs) Handles Me.FormClosed
         ' Any exception here is swallowed so closing the window never shows an error. Sfera is
         ' closed after the settings are written.
         Try

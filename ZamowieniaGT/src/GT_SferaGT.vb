@@ -779,7 +779,7 @@ Public Class GT_SferaGT
     ''' <summary>
     ''' Only Navireo and Rewizor give this manager. Any other module returns Nothing.
     ''' </summary>
-    Public Function DrkManager() As InsERT.DkrManager
+    Public Function DkrManager() As InsERT.DkrManager
         Dim x As InsERT.DkrManager = Nothing
         Try
             If _CzyNavireo Then

@@ -246,7 +246,7 @@ Public Class fm_RealizacjaSeryjna
         Dim SelectString As String
         Dim Result As Boolean = False
 
-        If DokParamDst.FiskalizcjaDostepna Then
+        If DokParamDst.FiskalizacjaDostepna Then
             ' The first query only checks whether the current user has any fiscal device
             ' (ust_Typ=2) in a profile. If so, the list below is restricted to that user's
             ' configurations; otherwise all matching configurations are listed.
@@ -394,21 +394,21 @@ Public Class fm_RealizacjaSeryjna
     ''' <summary>
     ''' Only a positive id replaces the found contractor; otherwise the earlier choice stays.
     ''' </summary>
-    Public Sub WstepnyEnterKh(oKh As String, KhId_Wybranego As Int32) Handles GTInsKh.PoWstepnymWybraniuKhEnter
+    Public Sub WstepnyEnterKh(KhSymbol As String, KhId_Wybranego As Int32) Handles GTInsKh.PoWstepnymWybraniuKhEnter
         If KhId_Wybranego > 0 Then
             ZnalezionyKhId = KhId_Wybranego
             ZnalezionyKhNazwa = tx_KhNazwa.Text
-            ZnalezionyKhSymbol = oKh
+            ZnalezionyKhSymbol = KhSymbol
         End If
 
         Application.DoEvents()
     End Sub
 
-    Public Sub WstepnyEnterOdb(oKh As String, KhId_Wybranego As Int32) Handles GTInsOdb.PoWstepnymWybraniuKhEnter
+    Public Sub WstepnyEnterOdb(KhSymbol As String, KhId_Wybranego As Int32) Handles GTInsOdb.PoWstepnymWybraniuKhEnter
         If KhId_Wybranego > 0 Then
             ZnalezionyOdbId = KhId_Wybranego
             ZnalezionyOdbNazwa = tx_OdbNazwa.Text
-            ZnalezionyOdbSymbol = oKh
+            ZnalezionyOdbSymbol = KhSymbol
         End If
 
         Application.DoEvents()
@@ -517,7 +517,7 @@ Public Class fm_RealizacjaSeryjna
     ''' other value uses the purchase settings.
     ''' </summary>
     Private Sub UstawFormyPlatnosci()
-        Dim DTSulo = New DataTable
+        Dim DTSuParametr = New DataTable
         Dim DtFormyP = New DataTable
         ' In these defaults, -2 means the method is unavailable, -1 means available with no
         ' default, and a positive value is the default id. For example, su_KartaSpr on with
@@ -552,9 +552,9 @@ Public Class fm_RealizacjaSeryjna
               " FROM dbo.su_Parametr" &
               " WHERE su_id=1"
 
-        If sql_Select(Form1.Myconn.SqlConn, True, DTSulo, SelectString, "Błąd odczytu form płatności", Nothing, 1500, Nothing) AndAlso DTSulo.Rows.Count = 1 Then
+        If sql_Select(Form1.Myconn.SqlConn, True, DTSuParametr, SelectString, "Błąd odczytu form płatności", Nothing, 1500, Nothing) AndAlso DTSuParametr.Rows.Count = 1 Then
             If DokParamDst.JestFormaPlatnosci = 1 Then
-                If (Not IsDBNull(DTSulo.Rows(0)("su_PlatOdr")) AndAlso Not DTSulo.Rows(0)("su_PlatOdr")) OrElse
+                If (Not IsDBNull(DTSuParametr.Rows(0)("su_PlatOdr")) AndAlso Not DTSuParametr.Rows(0)("su_PlatOdr")) OrElse
                         Not DokParamDst.JestKontrahent Then
                     rb_PKredytKupiecki.Enabled = False
                     lk_PKredytKupiecki.Enabled = False
@@ -568,15 +568,15 @@ Public Class fm_RealizacjaSeryjna
                     DokParamDst.JestKarta = False
                 End If
 
-                If Not IsDBNull(DTSulo.Rows(0)("su_PrzelewSpr")) AndAlso Not DTSulo.Rows(0)("su_PrzelewSpr") Then
+                If Not IsDBNull(DTSuParametr.Rows(0)("su_PrzelewSpr")) AndAlso Not DTSuParametr.Rows(0)("su_PrzelewSpr") Then
                     rb_PZaplPrzelewem.Enabled = False
                     DokParamDst.JestPrzelew = False
                 End If
 
-                If Not IsDBNull(DTSulo.Rows(0)("su_KartaSpr")) AndAlso DTSulo.Rows(0)("su_KartaSpr") Then KartaDomyslna = -1
-                If KartaDomyslna > -2 AndAlso Not IsDBNull(DTSulo.Rows(0)("su_KartaSprId")) _
-                    AndAlso DTSulo.Rows(0)("su_KartaSprId") > 0 Then
-                    KartaDomyslna = DTSulo.Rows(0)("su_KartaSprId")
+                If Not IsDBNull(DTSuParametr.Rows(0)("su_KartaSpr")) AndAlso DTSuParametr.Rows(0)("su_KartaSpr") Then KartaDomyslna = -1
+                If KartaDomyslna > -2 AndAlso Not IsDBNull(DTSuParametr.Rows(0)("su_KartaSprId")) _
+                    AndAlso DTSuParametr.Rows(0)("su_KartaSprId") > 0 Then
+                    KartaDomyslna = DTSuParametr.Rows(0)("su_KartaSprId")
                 End If
 
                 If KartaDomyslna > -2 Then
@@ -593,15 +593,15 @@ Public Class fm_RealizacjaSeryjna
                     DokParamDst.JestKarta = False
                 End If
 
-                If (Not IsDBNull(DTSulo.Rows(0)("su_KredytSpr")) AndAlso DTSulo.Rows(0)("su_KredytSpr") AndAlso
+                If (Not IsDBNull(DTSuParametr.Rows(0)("su_KredytSpr")) AndAlso DTSuParametr.Rows(0)("su_KredytSpr") AndAlso
                     DokParamDst.JestKontrahent) Then
                     KredytDomyślny = -1
                 End If
 
                 ' Credit stays enabled when su_KredytSpr is on; a positive su_KredytSprId is its
                 ' default.
-                If KredytDomyślny > -2 AndAlso Not IsDBNull(DTSulo.Rows(0)("su_KredytSprId")) _
-                    AndAlso DTSulo.Rows(0)("su_KredytSprId") > 0 Then KredytDomyślny = DTSulo.Rows(0)("su_KredytSprId")
+                If KredytDomyślny > -2 AndAlso Not IsDBNull(DTSuParametr.Rows(0)("su_KredytSprId")) _
+                    AndAlso DTSuParametr.Rows(0)("su_KredytSprId") > 0 Then KredytDomyślny = DTSuParametr.Rows(0)("su_KredytSprId")
                 If KredytDomyślny > -2 Then
                     SelectString = "SELECT fp_id, fp_Nazwa, fp_Termin FROM dbo.sl_FormaPlatnosci" &
                          " WHERE fp_Aktywna=1 AND fp_Typ=3 ORDER BY fp_nazwa"
@@ -616,15 +616,15 @@ Public Class fm_RealizacjaSeryjna
                     DokParamDst.JestKredyt = False
                 End If
             Else
-                If Not IsDBNull(DTSulo.Rows(0)("su_PrzelewZak")) AndAlso Not DTSulo.Rows(0)("su_PrzelewZak") Then
+                If Not IsDBNull(DTSuParametr.Rows(0)("su_PrzelewZak")) AndAlso Not DTSuParametr.Rows(0)("su_PrzelewZak") Then
                     rb_PZaplPrzelewem.Enabled = False
                     DokParamDst.JestPrzelew = False
                 End If
 
-                If Not IsDBNull(DTSulo.Rows(0)("su_KartaZak")) AndAlso DTSulo.Rows(0)("su_KartaZak") Then KartaZakDomyslna = -1
-                If KartaZakDomyslna > -2 AndAlso Not IsDBNull(DTSulo.Rows(0)("su_KartaZakId")) _
-                AndAlso DTSulo.Rows(0)("su_KartaZakId") > 0 Then
-                    KartaZakDomyslna = DTSulo.Rows(0)("su_KartaZakId")
+                If Not IsDBNull(DTSuParametr.Rows(0)("su_KartaZak")) AndAlso DTSuParametr.Rows(0)("su_KartaZak") Then KartaZakDomyslna = -1
+                If KartaZakDomyslna > -2 AndAlso Not IsDBNull(DTSuParametr.Rows(0)("su_KartaZakId")) _
+                AndAlso DTSuParametr.Rows(0)("su_KartaZakId") > 0 Then
+                    KartaZakDomyslna = DTSuParametr.Rows(0)("su_KartaZakId")
                 End If
 
                 ' Credit is never offered for purchase documents.
@@ -635,12 +635,12 @@ Public Class fm_RealizacjaSeryjna
                 If KartaZakDomyslna > -2 Then
                     SelectString = "SELECT fp_id, fp_Nazwa, fp_Termin FROM dbo.sl_FormaPlatnosci WHERE fp_Aktywna=1" &
                         " AND fp_Typ=2 ORDER BY fp_nazwa"
-                    ' The purchase card list is loaded into DTSulo, replacing the su_Parametr row,
+                    ' The purchase card list is loaded into DTSuParametr, replacing the su_Parametr row,
                     ' which is not read again after this point.
-                    If sql_Select(Form1.Myconn.SqlConn, True, DTSulo, SelectString, "Błąd odczytu form płatności Kartą Zakup", Nothing, 1500, Nothing) _
-                        AndAlso DTSulo.Rows.Count > 0 AndAlso
+                    If sql_Select(Form1.Myconn.SqlConn, True, DTSuParametr, SelectString, "Błąd odczytu form płatności Kartą Zakup", Nothing, 1500, Nothing) _
+                        AndAlso DTSuParametr.Rows.Count > 0 AndAlso
                         cmbM_PKarta.Init(lk_PKarta, False, "(nieokreślony)", False, "", False) Then
-                        cmbM_PKarta.Dodaj(DTSulo, "fp_id", "fp_nazwa", KartaZakDomyslna)
+                        cmbM_PKarta.Dodaj(DTSuParametr, "fp_id", "fp_nazwa", KartaZakDomyslna)
                     End If
                 Else
                     rb_PKarta.Enabled = False

@@ -61,7 +61,7 @@ Public Class fm_konfiguracja
 
     Private Sub fm_konfiguracja_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim i As Integer
-        Dim Index, IndexRnk As Integer
+        Dim Index, IndexMagazynu As Integer
         Dim worktable As DataTable = New DataTable
         ZmianaFlagi = False
         ZmianaMagSrc = False
@@ -103,14 +103,14 @@ Public Class fm_konfiguracja
         cmb_DokDomyslny_src.SelectedIndex = Index
         cmb_MagDomyslny_dst.Items.Clear()
         cmb_MagDomyslny_dst.Items.Add("Taki sam jak źródłowy")
-        IndexRnk = -1
+        IndexMagazynu = -1
         For i = 0 To Form1.DtMagazyn.Rows.Count - 1
             cmb_MagDomyslny_dst.Items.Add(Form1.DtMagazyn.Rows(i)("mag_nazwa"))
-            ' If no warehouse matches, IndexRnk stays -1 and item 0 is selected.
-            If Form1.DtMagazyn.Rows(i).Item("mag_id") = If(Form1.konf.VInt3 >= 0, Form1.konf.VInt3, 0) Then IndexRnk = i + 1
+            ' If no warehouse matches, IndexMagazynu stays -1 and item 0 is selected.
+            If Form1.DtMagazyn.Rows(i).Item("mag_id") = If(Form1.konf.VInt3 >= 0, Form1.konf.VInt3, 0) Then IndexMagazynu = i + 1
         Next
 
-        cmb_MagDomyslny_dst.SelectedIndex = If(IndexRnk = -1, 0, IndexRnk)
+        cmb_MagDomyslny_dst.SelectedIndex = If(IndexMagazynu = -1, 0, IndexMagazynu)
         cmb_przepiszDoPozycjiNr.SelectedIndex = If((Form1.konf.VInt5 >= 0) AndAlso (Form1.konf.VInt5 < 7), Form1.konf.VInt5, 0)
 
     End Sub

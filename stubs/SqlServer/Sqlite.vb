@@ -1,57 +1,57 @@
 ' Zastępuje silnik SQL Servera: wywołania systemowej biblioteki libsqlite3 (Mono: dllmap "sqlite3" → libsqlite3.so.0)
 Friend Module Sqlite3
-    Private Const Lib3 As String = "sqlite3"
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_open_v2(nazwa As Byte(), ByRef db As IntPtr, flagi As Integer, vfs As IntPtr) As Integer
+    Private Const SqliteLib As String = "sqlite3"
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_open_v2(nazwa As Byte(), ByRef db As IntPtr, flagi As Integer, vfs As IntPtr) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_close_v2(db As IntPtr) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_close_v2(db As IntPtr) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_busy_timeout(db As IntPtr, ms As Integer) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_busy_timeout(db As IntPtr, ms As Integer) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_prepare_v2(db As IntPtr, sql As Byte(), n As Integer, ByRef st As IntPtr, ByRef reszta As IntPtr) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_prepare_v2(db As IntPtr, sql As Byte(), n As Integer, ByRef st As IntPtr, ByRef reszta As IntPtr) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_exec(db As IntPtr, sql As Byte(), zwrotna As IntPtr, arg As IntPtr, ByRef blad As IntPtr) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_exec(db As IntPtr, sql As Byte(), zwrotna As IntPtr, arg As IntPtr, ByRef blad As IntPtr) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_step(st As IntPtr) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_step(st As IntPtr) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_finalize(st As IntPtr) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_finalize(st As IntPtr) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_errmsg(db As IntPtr) As IntPtr
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_errmsg(db As IntPtr) As IntPtr
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_changes(db As IntPtr) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_changes(db As IntPtr) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_get_autocommit(db As IntPtr) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_get_autocommit(db As IntPtr) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_count(st As IntPtr) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_count(st As IntPtr) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_name(st As IntPtr, i As Integer) As IntPtr
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_name(st As IntPtr, i As Integer) As IntPtr
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_decltype(st As IntPtr, i As Integer) As IntPtr
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_decltype(st As IntPtr, i As Integer) As IntPtr
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_type(st As IntPtr, i As Integer) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_type(st As IntPtr, i As Integer) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_int64(st As IntPtr, i As Integer) As Long
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_int64(st As IntPtr, i As Integer) As Long
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_double(st As IntPtr, i As Integer) As Double
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_double(st As IntPtr, i As Integer) As Double
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_text(st As IntPtr, i As Integer) As IntPtr
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_text(st As IntPtr, i As Integer) As IntPtr
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_blob(st As IntPtr, i As Integer) As IntPtr
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_blob(st As IntPtr, i As Integer) As IntPtr
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_bytes(st As IntPtr, i As Integer) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_column_bytes(st As IntPtr, i As Integer) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_bind_parameter_count(st As IntPtr) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_bind_parameter_count(st As IntPtr) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_bind_parameter_name(st As IntPtr, i As Integer) As IntPtr
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_bind_parameter_name(st As IntPtr, i As Integer) As IntPtr
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_bind_int64(st As IntPtr, i As Integer, v As Long) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_bind_int64(st As IntPtr, i As Integer, v As Long) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_bind_double(st As IntPtr, i As Integer, v As Double) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_bind_double(st As IntPtr, i As Integer, v As Double) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_bind_text(st As IntPtr, i As Integer, v As Byte(), n As Integer, zwolnij As IntPtr) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_bind_text(st As IntPtr, i As Integer, v As Byte(), n As Integer, zwolnij As IntPtr) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_bind_blob(st As IntPtr, i As Integer, v As Byte(), n As Integer, zwolnij As IntPtr) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_bind_blob(st As IntPtr, i As Integer, v As Byte(), n As Integer, zwolnij As IntPtr) As Integer
     End Function
-    <DllImport(Lib3, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_bind_null(st As IntPtr, i As Integer) As Integer
+    <DllImport(SqliteLib, CallingConvention:=CallingConvention.Cdecl)> Function sqlite3_bind_null(st As IntPtr, i As Integer) As Integer
     End Function
 
     Function Utf8(p As IntPtr, Optional n As Integer = -1) As String
