@@ -5,7 +5,7 @@ Imports ZamowieniaGT
 Public Class KonfiguracjaTests
 
     ''' <summary>
-    ''' Job 9: Program → Konfiguracja. Anuluj niczego nie zapisuje; Zapisz zapisuje w zgt_Konfiguracja,
+    ''' Program → Konfiguracja. Anuluj niczego nie zapisuje; Zapisz zapisuje w zgt_Konfiguracja,
     ''' a zmiana flag (VBool5) i wyboru magazynu źródłowego (VBool9) działa od razu w oknie głównym.
     ''' </summary>
     <Fact>

@@ -95,7 +95,7 @@ Public Class ListaTests
     End Function
 
     ''' <summary>
-    ''' Job 2: każdy z 16 rodzajów źródłowych pokazuje tylko swoje dokumenty (src_dok_typ) z okresu i magazynu,
+    ''' Każdy z 16 rodzajów źródłowych pokazuje tylko swoje dokumenty (src_dok_typ) z okresu i magazynu,
     ''' w kolejności kolumn z ReloadZamowienia także po odświeżeniu; status, rezerwacja, terminowość i okres
     ''' zawężają listę zamówień, a statusy innych dokumentów mają swoje opcje.
     ''' </summary>
@@ -268,7 +268,7 @@ Public Class ListaTests
     End Sub
 
     ''' <summary>
-    ''' Job 2 (odświeżanie): link Odśwież i F5 wczytują nowe dokumenty, zostawiają sortowanie i wybrany wiersz;
+    ''' Odświeżanie: link Odśwież i F5 wczytują nowe dokumenty, zostawiają sortowanie i wybrany wiersz;
     ''' po zmianie rodzaju sortowania nie ma.
     ''' </summary>
     <Fact>
@@ -297,7 +297,7 @@ Public Class ListaTests
     End Sub
 
     ''' <summary>
-    ''' Job 3: F8 filtruje listę wg nabywcy albo odbiorcy (nazwa, symbol, adres) i numerów, także po odświeżeniu,
+    ''' F8 filtruje listę wg nabywcy albo odbiorcy (nazwa, symbol, adres) i numerów, także po odświeżeniu,
     ''' Esc go zdejmuje; F7 szuka w nabywcach od bieżącego wiersza w dół.
     ''' </summary>
     <Fact>
@@ -344,7 +344,7 @@ Public Class ListaTests
     End Sub
 
     ''' <summary>
-    ''' Job 4: zaznaczanie, odznaczanie i odwracanie wybranych wierszy (menu linku Zaznacz, menu podręczne,
+    ''' Zaznaczanie, odznaczanie i odwracanie wybranych wierszy (menu linku Zaznacz, menu podręczne,
     ''' Spacja, podwójne kliknięcie, kliknięcie w kolumnie Zaznacz – każde odwraca raz, także po przejściu do
     ''' innego wiersza) i wszystkich – tylko tych, które przepuszcza filtr F8.
     ''' </summary>
@@ -397,7 +397,7 @@ Public Class ListaTests
         End Try
     End Sub
 
-    ''' <summary>Job 10: lista w schowku – nagłówki widocznych kolumn w ich kolejności i wiersze, rozdzielone tabulatorem.</summary>
+    ''' <summary>Lista w schowku – nagłówki widocznych kolumn w ich kolejności i wiersze, rozdzielone tabulatorem.</summary>
     <Fact>
     Public Sub KopiowanieListyDoSchowka()
         Dim f As Form1 = ProgramTestowy.Uruchomiony()
@@ -418,7 +418,7 @@ Public Class ListaTests
     End Sub
 
     ''' <summary>
-    ''' Job 11: podgląd wydruku listy (DataGridPrinter) – tytuł z okresem, tylko widoczne kolumny w ich kolejności
+    ''' Podgląd wydruku listy (DataGridPrinter) – tytuł z okresem, tylko widoczne kolumny w ich kolejności
     ''' i wiersze przepuszczone przez filtr F8; wydruk przez okno wyboru drukarki, a bez drukarki (CUPS) komunikat błędu.
     ''' </summary>
     <Fact>
@@ -475,7 +475,7 @@ Public Class ListaTests
     End Sub
 
     ''' <summary>
-    ''' Job 13: zamknięcie okna zapisuje filtry w rejestrze i zamyka Sferę z połączeniem; następny start je odtwarza –
+    ''' Zamknięcie okna zapisuje filtry w rejestrze i zamyka Sferę z połączeniem; następny start je odtwarza –
     ''' okres i kategorię zawsze, status, terminowość, rezerwację i znacznik realizacji tylko przy tym samym rodzaju
     ''' źródłowym. Zostawia uruchomione okno dla dalszych testów.
     ''' </summary>

@@ -10,7 +10,7 @@ Imports ZamowieniaGT
 Public Class RealizacjaLaczacTests
 
     ''' <summary>
-    ''' Job 6: ZK z rabatem i usługą → FS zapisana bez okna: pozycje, ceny, sumy, numer, powiązanie FS → ZK,
+    ''' ZK z rabatem i usługą → FS zapisana bez okna: pozycje, ceny, sumy, numer, powiązanie FS → ZK,
     ''' gotówka, uwagi z numerem i uwagami ZK, flaga na FS i na ZK, ZK zrealizowane (8) i znika z listy,
     ''' bez pytania o różnicowe, magazyn Sfery bez zmian.
     ''' </summary>

@@ -55,7 +55,7 @@ Public Class RealizacjaSeryjnaTests
     End Function
 
     ''' <summary>
-    ''' Job 7: okno ustawień otwarte przyciskiem (lista drukarek przez System.Management, wzorzec domyślny tego
+    ''' Okno ustawień otwarte przyciskiem (lista drukarek przez System.Management, wzorzec domyślny tego
     ''' komputera – nazwa z Wtsapi32 albo komputera), wybory trafiają do FS: odbiorca taki jak kontrahent, przelew,
     ''' flagi, kategoria, uwagi, fiskalizacja bez drukarki systemowej; FS wskazuje ZK, ZK zrealizowane.
     ''' </summary>
@@ -272,7 +272,7 @@ Public Class RealizacjaSeryjnaTests
     End Sub
 
     ''' <summary>
-    ''' Job 8: przyciski LPC tylko przy NIP-ie Form1.NIPLPC (sprawdzanym przy starcie – stąd podproces); Paragon
+    ''' Przyciski LPC tylko przy NIP-ie Form1.NIPLPC (sprawdzanym przy starcie – stąd podproces); Paragon
     ''' realizuje zaznaczone ZK bez okna ustawień jako PAi ze stawką VAT "0" i otwiera okno wydruku.
     ''' </summary>
     <Fact>

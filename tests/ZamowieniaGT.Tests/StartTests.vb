@@ -3,7 +3,7 @@ Imports ZamowieniaGT
 Public Class StartTests
 
     ''' <summary>
-    ''' Job 1: okno bazy → połączenie → licencja demo → logowanie operatora → konfiguracja domyślna
+    ''' Okno bazy → połączenie → licencja demo → logowanie operatora → konfiguracja domyślna
     ''' zapisana → Sfera → komunikat wersji próbnej → okno główne wypełnione.
     ''' </summary>
     <Fact>

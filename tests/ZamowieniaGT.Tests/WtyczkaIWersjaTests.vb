@@ -6,7 +6,7 @@ Imports ZestManLib
 Public Class WtyczkaIWersjaTests
 
     ''' <summary>
-    ''' Job 5: F3 pokazuje dokument tylko do odczytu (okno Sfery bez Zapisz); "Popraw dokument" otwiera go
+    ''' F3 pokazuje dokument tylko do odczytu (okno Sfery bez Zapisz); "Popraw dokument" otwiera go
     ''' do edycji – zmieniona ilość zapisana w bazie, lista przeładowana z nową wartością; płatności (karta
     ''' 1/4, raty 3/4) po obniżeniu wartości o połowę sumują się do brutto: karta zostaje, raty obcięte.
     ''' </summary>
@@ -50,7 +50,7 @@ Public Class WtyczkaIWersjaTests
     End Sub
 
     ''' <summary>
-    ''' Job 12: O programie (wersja, licencja); w menu Pomoc jedna pozycja licencji demonstracyjnej;
+    ''' O programie (wersja, licencja); w menu Pomoc jedna pozycja licencji demonstracyjnej;
     ''' sprawdzenie nowej wersji z pliku na pętli zwrotnej – obraz tylko dla nowszej, kliknięcie proponuje
     ''' aktualizację; adres nieosiągalny – brak informacji o wersji, obraz ukryty, bez komunikatu.
     ''' </summary>
@@ -113,7 +113,7 @@ Public Class WtyczkaIWersjaTests
     End Sub
 
     ''' <summary>
-    ''' Job 14: Subiekt GT tworzy wtyczkę po ProgId i woła Wykonaj – ZamowieniaGT.exe startuje bez okien bazy
+    ''' Subiekt GT tworzy wtyczkę po ProgId i woła Wykonaj – ZamowieniaGT.exe startuje bez okien bazy
     ''' i logowania (sesja operatora hosta w pd_Sesja). Ten sam start w podprocesie testu: ComRun, operator
     ''' hosta, magazyn podany przez Sferę (1) zamiast magazynu hosta (3), także jako docelowy, żadne okno bazy
     ''' ani logowania; operator hosta spoza bazy – komunikat i koniec programu.
@@ -171,7 +171,7 @@ Public Class WtyczkaIWersjaTests
     End Sub
 
     ''' <summary>
-    ''' Job 15: zapisana wersja (kfg_VMoney4) niższa – pytanie; Nie kończy program bez zmiany, Tak podnosi
+    ''' Zapisana wersja (kfg_VMoney4) niższa – pytanie; Nie kończy program bez zmiany, Tak podnosi
     ''' wersję do 406 i program działa; zapisana wyższa – propozycja aktualizacji (bez pliku wersji: strona
     ''' WWW) i koniec programu.
     ''' </summary>
