@@ -2,7 +2,6 @@ Imports Wspolne_RALSAZA
 Imports System.Data.SqlClient
 Imports InsERT
 Imports System.Xml
-Imports ADODB
 Imports System.Runtime.Serialization.Formatters.Binary
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class Form1
