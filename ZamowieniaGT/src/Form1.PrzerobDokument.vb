@@ -22,7 +22,7 @@ Partial Public Class Form1
         Dim oDokSrc As InsERT.SuDokument = Nothing
         ' oDokDst is a field, so it is cleared here. That way the final cleanup only ever closes a
         ' document opened in this call.
-        oDokDst = Nothing 'Nie zwalniamy poprzedniego oDok, bo either przepisaliśmy do kolejnego dok. obcego
+        oDokDst = Nothing 'Nie zwalniamy poprzedniego oDok, bo albo przepisaliśmy do kolejnego dok. obcego
         'albo dostaliśmy exceptiona i już nie musimy - poprzedniego już nie będzie
 
         Try

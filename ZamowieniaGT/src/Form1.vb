@@ -133,9 +133,9 @@ Partial Public Class Form1
     '3     4=FSZ
     '4     21=korekta FS
 
-    Private oDok As SuDokument 'Nazwa dokumentu
-    Private oDokDst As SuDokument 'Nazwa dokumentu
-    Private oPoz As SuPozycja 'Numer pozycji
+    Private oDok As SuDokument 'dokument Sfery (tworzony lub wyświetlany)
+    Private oDokDst As SuDokument 'dokument docelowy realizacji seryjnej
+    Private oPoz As SuPozycja 'pozycja dokumentu
     Private oDokReadOnly As Boolean
     Private WatekTrwa As Boolean = False
 
