@@ -243,10 +243,10 @@ Partial Public Class Form1
         Dim RodzajOkresu As Integer
         ' Only stored periods 0 to 7 and 11 to 12 are kept. Anything else, such as 9 or -1, falls
         ' back to 7, which is also the default when the key is missing.
-        RodzajOkresu = RegPath.ReadRegConfigKey("OkresDokumentow", 7)
-        If RodzajOkresu > 7 OrElse RodzajOkresu < 0 Then
-            If RodzajOkresu < 11 OrElse RodzajOkresu > 12 Then
-                RodzajOkresu = 7
+        RodzajOkresu = RegPath.ReadRegConfigKey("OkresDokumentow", GT_WyborDaty.RodzajOkresuEnum.BiezacyRok)
+        If RodzajOkresu > GT_WyborDaty.RodzajOkresuEnum.BiezacyRok OrElse RodzajOkresu < GT_WyborDaty.RodzajOkresuEnum.Dzisiaj Then
+            If RodzajOkresu < GT_WyborDaty.RodzajOkresuEnum.PoprzedniRok OrElse RodzajOkresu > GT_WyborDaty.RodzajOkresuEnum.ZakresDat Then
+                RodzajOkresu = GT_WyborDaty.RodzajOkresuEnum.BiezacyRok
             End If
         End If
 

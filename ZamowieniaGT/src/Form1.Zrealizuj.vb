@@ -175,7 +175,7 @@ Partial Public Class Form1
                     End If
                 End If
 
-                If oWiersz.Cells("dok_PodTyp").Value = 2 And (oWiersz.Cells("dok_PodTyp").Value = 2 Or oWiersz.Cells("dok_PodTyp").Value = 1) Then bJestPodTyp2 = True
+                If oWiersz.Cells("dok_PodTyp").Value = 2 Then bJestPodTyp2 = True
 
                 If Not IsDBNull(oWiersz.Cells("dok_PlatnikId").Value) AndAlso iPlatnikId <> oWiersz.Cells("dok_PlatnikId").Value Then
                     If iPlatnikId <> -1 Then bRozniKontrahenci = True
