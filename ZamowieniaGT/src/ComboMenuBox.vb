@@ -134,8 +134,7 @@ Public Class ComboMenuBox
         If mnu IsNot Nothing Then mnu.Dispose()
         mnu = New ContextMenuStrip
         For Each o As Opcja In Opcje
-            Dim op As Opcja = o
-            Dim it As New ToolStripMenuItem(o.Tekst, o.Obrazek, Sub() Wybierz(op))
+            Dim it As New ToolStripMenuItem(o.Tekst, o.Obrazek, Sub() Wybierz(o))
             it.Checked = (o.Id = _WybraneId)
             mnu.Items.Add(it)
         Next

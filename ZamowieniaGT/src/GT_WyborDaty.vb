@@ -83,8 +83,7 @@ Public Class GT_WyborDaty
     Private Sub lk_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs)
         Dim mnu As New ContextMenuStrip
         For Each r As RodzajOkresuEnum In Nazwy.Keys
-            Dim rr As RodzajOkresuEnum = r
-            Dim it As New ToolStripMenuItem(Nazwy(r), Nothing, Sub() Wybierz(rr))
+            Dim it As New ToolStripMenuItem(Nazwy(r), Nothing, Sub() Wybierz(r))
             it.Checked = (r = _Rodzaj)
             If r = RodzajOkresuEnum.ZakresDat Then mnu.Items.Add(New ToolStripSeparator)
             mnu.Items.Add(it)

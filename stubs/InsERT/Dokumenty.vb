@@ -310,7 +310,7 @@ Public Class SuDokument
     Friend S As Sesja
     Friend H As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
     Private Stan As New List(Of Object())
-    Private mFlaga As Object = DBNull.Value, mFlagaKom As Object = DBNull.Value, FlagaZm As Boolean
+    Private mFlaga As Object = DBNull.Value, mFlagaKom As Object = DBNull.Value, FlagaZmieniona As Boolean
     Public ReadOnly Property Pozycje As New SuPozycje(Me)
     Public ReadOnly Property PozycjeBrakujace As New PozycjeBrakujace
     Public Property AutoPrzeliczanie As Boolean = True
@@ -467,9 +467,9 @@ Public Class SuDokument
             Return K("dok_PlatnikId")
         End Get
         Set(v As Object)
-            Dim by As Object = K("dok_PlatnikId")
+            Dim dotychczasowy As Object = K("dok_PlatnikId")
             K("dok_PlatnikId") = v : K("dok_PlatnikAdreshId") = AdresH(v)
-            If IsDBNull(OdbiorcaId) OrElse Equals(OdbiorcaId, by) Then OdbiorcaId = v
+            If IsDBNull(OdbiorcaId) OrElse Equals(OdbiorcaId, dotychczasowy) Then OdbiorcaId = v
         End Set
     End Property
     Public Property OdbiorcaId As Object
@@ -675,7 +675,7 @@ Public Class SuDokument
             Return mFlaga
         End Get
         Set(v As Object)
-            mFlaga = If(v, DBNull.Value) : FlagaZm = True
+            mFlaga = If(v, DBNull.Value) : FlagaZmieniona = True
         End Set
     End Property
     Public Property FlagaKomentarz As Object
@@ -683,7 +683,7 @@ Public Class SuDokument
             Return mFlagaKom
         End Get
         Set(v As Object)
-            mFlagaKom = If(v, DBNull.Value) : FlagaZm = True
+            mFlagaKom = If(v, DBNull.Value) : FlagaZmieniona = True
         End Set
     End Property
 
@@ -791,7 +791,7 @@ Public Class SuDokument
                                                    Typ, K("dok_MagId"), rok, rok.AddYears(1), Numer, NumerRozszerzenie.ToString)) > 0 Then
                     Throw New COMException("Dokument o numerze " & Numer.ToString & NumerRozszerzenie.ToString & " już istnieje.")
                 End If
-                If nowy OrElse IsDBNull(NumerPelny) Then H("dok_NrPelny") = NumerPelnyWg()
+                If nowy OrElse IsDBNull(NumerPelny) Then H("dok_NrPelny") = ZlozNumerPelny()
                 If nowy Then
                     Dim w As New Dictionary(Of String, Object)(H)
                     w.Remove("dok_Id")
@@ -812,7 +812,7 @@ Public Class SuDokument
                         S.Zmien("dok_Pozycja", "ob_Id", w)
                     End If
                 Next
-                If FlagaZm Then
+                If FlagaZmieniona Then
                     S.Wykonaj("DELETE FROM fl_Wartosc WHERE flw_IdObiektu=@p0 AND flw_IdGrupyFlag=@p1", Identyfikator, GrupaFlag)
                     If Not IsDBNull(mFlaga) AndAlso mFlaga.ToString <> "" Then
                         Dim f As Object = S.Wartosc("SELECT flg_Id FROM fl__Flagi WHERE flg_IdGrupy=@p0 AND flg_Text=@p1", GrupaFlag, mFlaga)
@@ -839,12 +839,12 @@ Public Class SuDokument
         End SyncLock
         Pozycje.Usuniete.Clear()
         Stan = Skutek()
-        FlagaZm = False
+        FlagaZmieniona = False
     End Sub
     ''' <summary>Skrót typu, numer z rozszerzeniem, symbol magazynu, rok: "ZK 4A/MAG/2026".</summary>
-    Private Function NumerPelnyWg() As String
-        Dim m As String = "FZ FS RZ RS MM PZ WZ PW RW ZW ZD ZK PA FM".Split(" "c)(Array.IndexOf({1, 2, 3, 4, 9, 10, 11, 12, 13, 14, 15, 16, 21, 62}, Typ))
-        Return m & " " & Numer.ToString & NumerRozszerzenie.ToString & "/" & S.Wartosc("SELECT mag_Symbol FROM sl_Magazyn WHERE mag_Id=@p0", K("dok_MagId")).ToString & "/" & CDate(DataWystawienia).ToString("yyyy")
+    Private Function ZlozNumerPelny() As String
+        Dim skrot As String = "FZ FS RZ RS MM PZ WZ PW RW ZW ZD ZK PA FM".Split(" "c)(Array.IndexOf({1, 2, 3, 4, 9, 10, 11, 12, 13, 14, 15, 16, 21, 62}, Typ))
+        Return skrot & " " & Numer.ToString & NumerRozszerzenie.ToString & "/" & S.Wartosc("SELECT mag_Symbol FROM sl_Magazyn WHERE mag_Id=@p0", K("dok_MagId")).ToString & "/" & CDate(DataWystawienia).ToString("yyyy")
     End Function
 
     ''' <summary>Okno dokumentu w wątku okien (UI); wraca po jego zamknięciu.</summary>
@@ -866,7 +866,7 @@ Public Class SuDokument
     End Sub
 
     Public Sub Drukuj(Optional zOknem As Boolean = False)
-        Sesja.Zapisz("Drukuj dokument=" & NumerPelny.ToString & " id=" & Identyfikator.ToString & " oknoWydruku=" & zOknem)
+        Sesja.ZapiszWDzienniku("Drukuj dokument=" & NumerPelny.ToString & " id=" & Identyfikator.ToString & " oknoWydruku=" & zOknem)
     End Sub
     ''' <summary>Ustawienia wzorca z wy_Wzorzec (liczba kopii); brak wzorca = wyjątek.</summary>
     Public Function PodajUstawieniaDrukowania(wzorzecId As Integer) As UstawieniaWydruku
@@ -875,8 +875,8 @@ Public Class SuDokument
         Return New UstawieniaWydruku With {.WzorzecId = wzorzecId, .IloscKopii = kopie}
     End Function
     Public Sub DrukujWgUstawienEx(u As UstawieniaWydruku)
-        If RejestrujNaUF Then Sesja.Zapisz("RejestrujNaUF dokument=" & NumerPelny.ToString & " id=" & Identyfikator.ToString & " drukarkaFiskalna=" & DrukarkaFiskalnaId.ToString)
-        Sesja.Zapisz("DrukujWgUstawienEx dokument=" & NumerPelny.ToString & " id=" & Identyfikator.ToString & " wzorzec=" & u.WzorzecId &
+        If RejestrujNaUF Then Sesja.ZapiszWDzienniku("RejestrujNaUF dokument=" & NumerPelny.ToString & " id=" & Identyfikator.ToString & " drukarkaFiskalna=" & DrukarkaFiskalnaId.ToString)
+        Sesja.ZapiszWDzienniku("DrukujWgUstawienEx dokument=" & NumerPelny.ToString & " id=" & Identyfikator.ToString & " wzorzec=" & u.WzorzecId &
                      " drukarka=" & If(u.DrukarkaDomyslSysOp, "(domyślna)", u.Drukarka) & " kopie=" & u.IloscKopii & " tylkoKopie=" & u.DrukujTylkoKopie &
                      " glowny=" & u.DrukujDokumentGlowny & String.Concat(u.Powiazane.Select(Function(p) " " & p.Key.ToString.Replace("gtaWydrukPowiazanyTyp", "") & "=" & If(p.Value.Drukuj, p.Value.Drukarka, "nie"))))
     End Sub

@@ -201,7 +201,7 @@ Friend Class Sesja
         Wykonaj("UPDATE " & tabela & " SET " & String.Join(", ", k.Select(Function(x, i) x & "=@p" & i)) & " WHERE " & klucz & "=@p" & k.Length, p.ToArray())
     End Sub
     ''' <summary>Zapis żądania wydruku/fiskalizacji do pliku INSERT_STUB_LOG (domyślnie %TEMP%/InsERT-stub.log).</summary>
-    Friend Shared Sub Zapisz(tekst As String)
+    Friend Shared Sub ZapiszWDzienniku(tekst As String)
         Dim plik As String = Environment.GetEnvironmentVariable("INSERT_STUB_LOG")
         If String.IsNullOrEmpty(plik) Then plik = IO.Path.Combine(IO.Path.GetTempPath(), "InsERT-stub.log")
         IO.File.AppendAllText(plik, Now.ToString("yyyy-MM-dd HH:mm:ss") & " " & tekst & Environment.NewLine)

@@ -68,11 +68,11 @@ Friend Class Polaczenie
 
     Private Function Czytaj(n As Integer) As Byte()
         Dim b(n - 1) As Byte
-        Dim jest = 0
-        While jest < n
-            Dim r = strumien.Read(b, jest, n - jest)
+        Dim przeczytane = 0
+        While przeczytane < n
+            Dim r = strumien.Read(b, przeczytane, n - przeczytane)
             If r <= 0 Then Return Nothing
-            jest += r
+            przeczytane += r
         End While
         Return b
     End Function
@@ -97,7 +97,7 @@ Friend Class Polaczenie
         Loop
     End Sub
 
-    Private Shared Function Naglowki(d As Byte()) As Integer
+    Private Shared Function DlugoscNaglowkow(d As Byte()) As Integer
         Return BitConverter.ToInt32(d, 0) ' ALL_HEADERS: długość razem z polem długości
     End Function
 
@@ -134,7 +134,7 @@ Friend Class Polaczenie
 
 #Region "Logowanie"
     Private Function Login(d As Byte()) As Boolean
-        Dim pole = Function(o As Integer) Encoding.Unicode.GetString(d, BitConverter.ToUInt16(d, o), BitConverter.ToUInt16(d, o + 2) * 2)
+        Dim pole = Function(przesuniecie As Integer) Encoding.Unicode.GetString(d, BitConverter.ToUInt16(d, przesuniecie), BitConverter.ToUInt16(d, przesuniecie + 2) * 2)
         Dim rozm = BitConverter.ToInt32(d, 8)
         If rozm >= 512 AndAlso rozm <= 32767 Then rozmiarPakietu = rozm
         Dim uzytkownik = pole(40)
@@ -184,13 +184,13 @@ Friend Class Polaczenie
 
 #Region "Polecenia"
     Private Sub Partia(d As Byte())
-        Dim h = Naglowki(d)
+        Dim h = DlugoscNaglowkow(d)
         If Not Wykonaj(Encoding.Unicode.GetString(d, h, d.Length - h), Nothing, False) Then Done(2, 0, 0)
         Wyslij()
     End Sub
 
     Private Sub Rpc(d As Byte())
-        Dim p = Naglowki(d)
+        Dim p = DlugoscNaglowkow(d)
         Do While p < d.Length
             Dim dl = BitConverter.ToUInt16(d, p) : p += 2
             Dim proc As String
@@ -226,7 +226,7 @@ Friend Class Polaczenie
     End Sub
 
     Private Sub Tm(d As Byte())
-        Dim p = Naglowki(d)
+        Dim p = DlugoscNaglowkow(d)
         Try
             Dim opis = Function() BVarbyte(BitConverter.GetBytes(transakcja))
             Select Case BitConverter.ToUInt16(d, p)

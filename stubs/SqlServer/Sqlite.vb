@@ -65,7 +65,7 @@ Friend Module Sqlite3
         Return Encoding.UTF8.GetString(b)
     End Function
 
-    Function Z0(s As String) As Byte()
+    Function Utf8ZakonczoneZerem(s As String) As Byte()
         Return Encoding.UTF8.GetBytes(s & vbNullChar)
     End Function
 End Module
@@ -87,7 +87,7 @@ Friend Class Baza
 
     Sub New(nazwa As String, plik As String, utworz As Boolean)
         Me.Nazwa = nazwa
-        Dim rc = sqlite3_open_v2(Z0(plik), db, If(utworz, 6, 2), IntPtr.Zero)
+        Dim rc = sqlite3_open_v2(Utf8ZakonczoneZerem(plik), db, If(utworz, 6, 2), IntPtr.Zero)
         If rc <> 0 Then
             Dim msg = Utf8(sqlite3_errmsg(db))
             sqlite3_close_v2(db)
@@ -105,7 +105,7 @@ Friend Class Baza
 
     Function Wykonaj(sql As String, Optional parametry As Dictionary(Of String, Object) = Nothing) As Wynik
         Dim st As IntPtr, reszta As IntPtr
-        If sqlite3_prepare_v2(db, Z0(sql), -1, st, reszta) <> 0 Then Throw New Exception(Utf8(sqlite3_errmsg(db)))
+        If sqlite3_prepare_v2(db, Utf8ZakonczoneZerem(sql), -1, st, reszta) <> 0 Then Throw New Exception(Utf8(sqlite3_errmsg(db)))
         Dim w As New Wynik
         Try
             If parametry IsNot Nothing Then
@@ -116,8 +116,8 @@ Friend Class Baza
                     Powiaz(st, i, v)
                 Next
             End If
-            Dim kolumn = sqlite3_column_count(st)
-            For i = 0 To kolumn - 1
+            Dim liczbaKolumn = sqlite3_column_count(st)
+            For i = 0 To liczbaKolumn - 1
                 w.Nazwy.Add(Utf8(sqlite3_column_name(st, i)))
                 w.Deklarowane.Add(Utf8(sqlite3_column_decltype(st, i)))
             Next
@@ -125,8 +125,8 @@ Friend Class Baza
                 Dim rc = sqlite3_step(st)
                 If rc = 101 Then Exit Do ' SQLITE_DONE
                 If rc <> 100 Then Throw New Exception(Utf8(sqlite3_errmsg(db)))
-                Dim r(kolumn - 1) As Object
-                For i = 0 To kolumn - 1
+                Dim r(liczbaKolumn - 1) As Object
+                For i = 0 To liczbaKolumn - 1
                     Select Case sqlite3_column_type(st, i)
                         Case 1 : r(i) = sqlite3_column_int64(st, i)
                         Case 2 : r(i) = sqlite3_column_double(st, i)
@@ -141,7 +141,7 @@ Friend Class Baza
                 Next
                 w.Wiersze.Add(r)
             Loop
-            If kolumn = 0 Then w.Zmienione = sqlite3_changes(db)
+            If liczbaKolumn = 0 Then w.Zmienione = sqlite3_changes(db)
         Finally
             sqlite3_finalize(st)
         End Try
@@ -171,7 +171,7 @@ Friend Class Baza
     ''' <summary>Wykonuje skrypt SQLite (wiele poleceń) bez tłumaczenia.</summary>
     Sub WykonajSkrypt(sql As String)
         Dim blad As IntPtr
-        If sqlite3_exec(db, Z0(sql), IntPtr.Zero, IntPtr.Zero, blad) <> 0 Then Throw New Exception(Utf8(blad))
+        If sqlite3_exec(db, Utf8ZakonczoneZerem(sql), IntPtr.Zero, IntPtr.Zero, blad) <> 0 Then Throw New Exception(Utf8(blad))
     End Sub
 
     ''' <summary>Daty trzymane są jako tekst 'yyyy-MM-dd HH:mm:ss'.</summary>

@@ -226,14 +226,14 @@ Friend Class Tlumacz
         If pierwszy.Jest("WITH") Then p.Rodzaj = "SELECT"
         p.Wyrazenia = Wyrazenia(s)
         Aliasy = p.Wyrazenia
-        Top(s)
+        TopNaLimit(s)
         p.Sql = Tekst(Przeksztalc(s))
         w.Add(p)
         Return w
     End Function
 
     ''' <summary>SELECT TOP n … → SELECT … LIMIT n (na końcu tego samego zapytania).</summary>
-    Private Shared Sub Top(s As List(Of Tok))
+    Private Shared Sub TopNaLimit(s As List(Of Tok))
         For i = 0 To s.Count - 3
             If Not s(i).Jest("SELECT") Then Continue For
             Dim k = i + 1

@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports Wspolne_RALSAZA
 Imports ZamowieniaGT
 

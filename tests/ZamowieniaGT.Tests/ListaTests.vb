@@ -502,7 +502,7 @@ Public Class ListaTests
         Assert.Empty(Okna.Nieoczekiwane.Skip(bylo))
         Przywroc(h)
         Form1.RegPath.WriteRegConfigKey("Kategoria", -1) ' rejestr też bez zmian dla dalszych startów
-        Form1.RegPath.WriteRegConfigKey("OkresDokumentow", 7)
+        Form1.RegPath.WriteRegConfigKey("OkresDokumentow", CInt(GT_WyborDaty.RodzajOkresuEnum.BiezacyRok))
     End Sub
 
 End Class

@@ -129,7 +129,7 @@ Public Class RealizacjaLaczacTests
     ''' <summary>
     ''' Brak towaru przy zapisie (ZapiszSymulacja) → komunikat i okno dokumentu, w którym użytkownik zmniejsza
     ''' ilość i zapisuje; zamówienie różnicowe (VBool8) z tym samym numerem i literą A, a różnicowe do niego
-    ''' z kolejną literą B (pętla poprawiona w pierwszym commicie).
+    ''' z kolejną literą B.
     ''' </summary>
     <Fact>
     Public Sub BrakTowaruOknoIRoznicoweZKolejnaLitera()

@@ -161,7 +161,7 @@ Public Class RealizacjaSeryjnaTests
     End Sub
 
     ''' <summary>
-    ''' Źródło PW (cmbM_rodzaj_src id 14, poprawka PodajParametryDokumentu: 13 → PW): bez kontrahenta, więc okno
+    ''' Źródło PW (cmbM_rodzaj_src id 14, PodajParametryDokumentu: 13 → PW): bez kontrahenta, więc okno
     ''' proponuje kontrahenta wybranego – wyszukany w polu GT_KhInstynkt trafia na WZ; PW bez powiązania jak ZK.
     ''' </summary>
     <Fact>
