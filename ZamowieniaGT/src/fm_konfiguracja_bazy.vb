@@ -88,6 +88,8 @@ Public Class fm_konfiguracja_bazy
         Dim Zmienna = Function(n As String) Environment.GetEnvironmentVariable(n)
         Dim dt As New DataTable
         com_dll = True
+        ' Wtyczka Subiekta GT: Sfera GT z operatorem hosta, bez Navireo zapisanego w rejestrze.
+        ch_Navireo.Checked = False
         tx_Serwer.Text = Zmienna(ZestManLib.ZestawienieZamowieniaGT.ZmiennaSerwer)
         cb_Autentykacja.SelectedIndex = If(Zmienna(ZestManLib.ZestawienieZamowieniaGT.ZmiennaWinAuth) = "1", 1, 0)
         tx_Login.Text = Zmienna(ZestManLib.ZestawienieZamowieniaGT.ZmiennaLogin)

@@ -1,5 +1,6 @@
 Imports System.Net
 Imports System.Reflection
+Imports Wspolne_RALSAZA
 Imports ZamowieniaGT
 Imports ZestManLib
 
@@ -114,7 +115,7 @@ Public Class WtyczkaIWersjaTests
 
     ''' <summary>
     ''' Subiekt GT tworzy wtyczkę po ProgId i woła Wykonaj – ZamowieniaGT.exe startuje bez okien bazy
-    ''' i logowania (sesja operatora hosta w pd_Sesja). Ten sam start w podprocesie testu: ComRun, operator
+    ''' i logowania (sesja operatora hosta w pd_Sesja), przez Sferę GT także przy Navireo zaznaczonym w rejestrze. Ten sam start w podprocesie testu: ComRun, operator
     ''' hosta, magazyn podany przez Sferę (1) zamiast magazynu hosta (3), także jako docelowy, żadne okno bazy
     ''' ani logowania; operator hosta spoza bazy – komunikat i koniec programu.
     ''' </summary>
@@ -122,6 +123,8 @@ Public Class WtyczkaIWersjaTests
     Public Sub StartZSubiektaJakoWtyczka()
         ProgramTestowy.Uruchomiony()
         Dim ostatnia As Object = Srodowisko.Wartosc("SELECT MAX(ses_Id) FROM pd_Sesja")
+        Dim reg As New RegistryConfiguration(Form1.Reg_Proj_XML)
+        reg.WriteRegConfigKey("SQLNavireo", 1)
         Dim wtyczka = CType(CreateObject("ZestManLib.ZamowieniaGT"), IZestawienieWlasne)
         Assert.Equal(ZestawienieZamowieniaGT.ProgramSubiektGT, wtyczka.Programy)
         ' Dane hosta jak w przykładzie przyklad/HostZestawienia.
@@ -133,6 +136,7 @@ Public Class WtyczkaIWersjaTests
             Assert.True(Okna.Czekaj(Function() CInt(Srodowisko.Wartosc("SELECT COUNT(*) FROM pd_Sesja WHERE ses_Id > @p0 AND ses_UzytkId=1", ostatnia)) > 0, 60), "Brak sesji operatora hosta")
         Finally
             If Not p.HasExited Then p.Kill()
+            reg.WriteRegConfigKey("SQLNavireo", 0)
         End Try
 
         Dim w As String = Srodowisko.Podproces("WtyczkaIWersjaTests.StartZSubiekta").Value
