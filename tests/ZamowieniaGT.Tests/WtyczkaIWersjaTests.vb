@@ -115,9 +115,10 @@ Public Class WtyczkaIWersjaTests
 
     ''' <summary>
     ''' Subiekt GT tworzy wtyczkę po ProgId i woła Wykonaj – ZamowieniaGT.exe startuje bez okien bazy
-    ''' i logowania (sesja operatora hosta w pd_Sesja), przez Sferę GT także przy Navireo zaznaczonym w rejestrze. Ten sam start w podprocesie testu: ComRun, operator
-    ''' hosta, magazyn podany przez Sferę (1) zamiast magazynu hosta (3), także jako docelowy, żadne okno bazy
-    ''' ani logowania; operator hosta spoza bazy – komunikat i koniec programu.
+    ''' i logowania (sesja operatora hosta w pd_Sesja), przez Sferę GT także przy Navireo zaznaczonym w
+    ''' rejestrze. Ten sam start w podprocesie testu: ComRun, operator hosta, magazyn podany przez Sferę (1)
+    ''' zamiast magazynu hosta (3), także jako docelowy, żadne okno bazy ani logowania; operator
+    ''' hosta spoza bazy – komunikat i koniec programu.
     ''' </summary>
     <Fact>
     Public Sub StartZSubiektaJakoWtyczka()
